@@ -1,0 +1,2 @@
+Public Class UCKoftdatenTest
+End Class

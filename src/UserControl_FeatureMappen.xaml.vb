@@ -1,0 +1,3 @@
+Partial Public Class UserControl_FeatureMappen
+
+End Class

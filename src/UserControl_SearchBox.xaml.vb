@@ -1,0 +1,3 @@
+Partial Public Class UserControl_SearchBox
+
+End Class
