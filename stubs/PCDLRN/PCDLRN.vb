@@ -1,0 +1,682 @@
+' Stand-in for the PC-DMIS automation interface (PCDLRN): an in-memory part program. A Command is a
+' cursor over the program's command list; what the caller puts into a command is kept and read back.
+' There is no display, no machine and no measuring: measured values are only what was put in.
+Imports System.Globalization
+Imports System.Runtime.InteropServices
+
+Namespace PCDLRN
+
+    Public Interface IApplication
+        Property Visible As Boolean
+    End Interface
+
+    Public Interface IPartProgram
+        ReadOnly Property Commands As Commands
+    End Interface
+
+    Public Interface ICommands
+        ReadOnly Property CurrentCommand As Command
+    End Interface
+
+    Public Interface ICommand
+        Property ID As String
+        ReadOnly Property IsComment As Boolean
+        ReadOnly Property CommentCommand As Comment
+        Sub [Next]()
+        Sub ReDraw()
+        Function GetToggleValue(f As ENUM_FIELD_TYPES, Optional i As Integer = 0) As Integer
+        Sub SetToggleString(v As Integer, f As ENUM_FIELD_TYPES, Optional i As Integer = 0)
+    End Interface
+
+    Public Interface IComment
+        Function GetLine(i As Integer) As String
+    End Interface
+
+    Public Interface IFeatCmd
+        Function GetData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) As Boolean
+        Sub PutData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE)
+    End Interface
+
+    Public Class Application
+        Implements IApplication
+        Public Property ActivePartProgram As New PartProgram
+        Public Property Visible As Boolean Implements IApplication.Visible
+        Public Property StatusBar As String = ""
+
+        Public Sub Maximize()
+        End Sub
+    End Class
+
+    Public Class PartProgram
+        Implements IPartProgram
+        Public ReadOnly Property Commands As Commands Implements IPartProgram.Commands
+        Public Property Name As String = ""
+        Public Property FullName As String = ""
+        Public Property CurrentArm As Integer = 1
+        Public ReadOnly Property ConnectedToSlave As Boolean
+        Public ReadOnly Property EditWindow As New EditWindow
+
+        Public Sub New()
+            Commands = New Commands(Me)
+        End Sub
+
+        Public Sub ToggleMasterSlaveMode()
+            _ConnectedToSlave = Not _ConnectedToSlave
+        End Sub
+
+        Public Sub RefreshPart()
+        End Sub
+    End Class
+
+    Public Class EditWindow
+        Public Sub SelectCommand()
+        End Sub
+    End Class
+
+    ' What one command of the program holds; Command objects point at it.
+    Friend Class CommandData
+        Public Type As OBTYPE
+        Public ID As String = ""
+        Public Uid As Integer
+        Public Pos As Integer ' index it had when removed
+        Public Arm As Integer ' 1 master, 2 slave, 3 both
+        Public Marked As Boolean
+        Public ReadOnly Texts As New Dictionary(Of String, String)
+        Public ReadOnly Toggles As New Dictionary(Of String, Integer)
+        Public ReadOnly Parts As New Dictionary(Of Type, Object)
+
+        Public Function Text(f As Integer, i As Integer) As String
+            Dim s As String = Nothing
+            Return If(Texts.TryGetValue(f & "/" & i, s), s, "")
+        End Function
+
+        Public Sub SetText(f As Integer, i As Integer, s As String)
+            Texts(f & "/" & i) = s
+        End Sub
+    End Class
+
+    Public Class Commands
+        Implements ICommands
+        Private Shared LastUid As Integer
+        Private ReadOnly List As New List(Of CommandData)
+        Private Ins As Integer ' index the next Add inserts at
+
+        Public ReadOnly Property Parent As PartProgram
+
+        Friend Sub New(p As PartProgram)
+            Parent = p
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+
+        ' index: a command ID (case-insensitive) or a 1-based position.
+        Default Public ReadOnly Property Item(index As Object) As Command
+            Get
+                If TypeOf index Is String Then
+                    Dim s = CStr(index)
+                    If s = "" Then Return Nothing
+                    Return Wrap(List.Find(Function(d) String.Equals(d.ID, s, StringComparison.OrdinalIgnoreCase)))
+                End If
+                If index Is Nothing Then Return Nothing
+                Dim n = CInt(index)
+                Return If(n >= 1 AndAlso n <= List.Count, Wrap(List(n - 1)), Nothing)
+            End Get
+        End Property
+
+        Public Function Add(type As OBTYPE, autoPosition As Boolean) As Command
+            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid)}
+            Ins = Math.Min(Ins, List.Count)
+            List.Insert(Ins, d)
+            Ins += 1
+            Return Wrap(d)
+        End Function
+
+        ' New commands go right after cmd; Nothing puts them at the start.
+        Public Sub InsertionPointAfter(cmd As Command)
+            Ins = If(cmd Is Nothing, 0, Place(cmd.D) + 1)
+        End Sub
+
+        Public ReadOnly Property CurrentCommand As Command Implements ICommands.CurrentCommand
+            Get
+                If List.Count = 0 Then Return Nothing
+                Return Wrap(List(Math.Max(Math.Min(Ins, List.Count) - 1, 0)))
+            End Get
+        End Property
+
+        Public ReadOnly Property LastCommand As Command
+            Get
+                Return If(List.Count = 0, Nothing, Wrap(List(List.Count - 1)))
+            End Get
+        End Property
+
+        ' The last alignment before the insertion point.
+        Public ReadOnly Property CurrentAlignment As Command
+            Get
+                For i = Math.Min(Ins, List.Count) - 1 To 0 Step -1
+                    If List(i).Type = OBTYPE.CMD_ALIGNMENT Then Return Wrap(List(i))
+                Next
+                Return Nothing
+            End Get
+        End Property
+
+        Public Function FindByUniqueID(hi As Integer, lo As Integer) As Command
+            If hi <> 0 Then Return Nothing
+            Return Wrap(List.Find(Function(d) d.Uid = lo))
+        End Function
+
+        Public Sub RemoveCommandRange(first As Command, last As Command)
+            Dim a = List.IndexOf(first.D), b = List.IndexOf(last.D)
+            If a < 0 OrElse b < a Then Return
+            For n = a To b
+                Remove(List(a))
+            Next
+        End Sub
+
+        Friend Sub Remove(d As CommandData)
+            Dim i = List.IndexOf(d)
+            If i < 0 Then Return
+            List.RemoveAt(i)
+            d.Pos = i
+            If i < Ins Then Ins -= 1
+        End Sub
+
+        ' Index of d; a removed command counts as standing just before the gap it left.
+        Private Function Place(d As CommandData) As Integer
+            Dim i = List.IndexOf(d)
+            Return If(i < 0, d.Pos - 1, i)
+        End Function
+
+        Friend Function Neighbour(d As CommandData, forward As Boolean) As CommandData
+            Dim i = If(forward, Place(d) + 1, If(List.Contains(d), Place(d), d.Pos) - 1)
+            If i < 0 OrElse i >= List.Count Then Throw New InvalidOperationException("No command " & If(forward, "after", "before") & " this one.")
+            Return List(i)
+        End Function
+
+        Private Function Wrap(d As CommandData) As Command
+            Return If(d Is Nothing, Nothing, New Command(Me, d))
+        End Function
+    End Class
+
+    Public Class Command
+        Implements ICommand
+        Friend D As CommandData
+
+        Friend Sub New(p As Commands, d As CommandData)
+            Parent = p
+            Me.D = d
+        End Sub
+
+        Public ReadOnly Property Parent As Commands
+
+        Public ReadOnly Property Type As OBTYPE
+            Get
+                Return D.Type
+            End Get
+        End Property
+
+        Public Property ID As String Implements ICommand.ID
+            Get
+                Return D.ID
+            End Get
+            Set(value As String)
+                D.ID = If(value, "")
+            End Set
+        End Property
+
+        Public Sub GetUniqueID(ByRef hi As Integer, ByRef lo As Integer)
+            hi = 0
+            lo = D.Uid
+        End Sub
+
+        ' Next and Prev move this object to the neighbouring command; past either end they throw.
+        Public Sub [Next]() Implements ICommand.Next
+            D = Parent.Neighbour(D, True)
+        End Sub
+
+        Public Sub Prev()
+            D = Parent.Neighbour(D, False)
+        End Sub
+
+        Public ReadOnly Property IsFeature As Boolean
+            Get
+                Return Type = OBTYPE.CONST_MID_POINT OrElse IsDCCFeature
+            End Get
+        End Property
+
+        Public ReadOnly Property IsDCCFeature As Boolean
+            Get
+                Return Type >= 600 AndAlso Type < 700
+            End Get
+        End Property
+
+        Public ReadOnly Property IsDimension As Boolean
+            Get
+                Return Type >= 1000 AndAlso Type < 1200
+            End Get
+        End Property
+
+        Public ReadOnly Property IsComment As Boolean Implements ICommand.IsComment
+            Get
+                Return Type = OBTYPE.CMD_COMMENT
+            End Get
+        End Property
+
+        Public ReadOnly Property IsMove As Boolean
+            Get
+                Return Type = 150 ' a move command
+            End Get
+        End Property
+
+        Public ReadOnly Property IsActiveTip As Boolean
+            Get
+                Return Type = OBTYPE.SET_ACTIVE_TIP
+            End Get
+        End Property
+
+        Public ReadOnly Property MasterArm As Boolean
+            Get
+                Return D.Arm = 1
+            End Get
+        End Property
+
+        Public ReadOnly Property SlaveArm As Boolean
+            Get
+                Return D.Arm = 2
+            End Get
+        End Property
+
+        Public ReadOnly Property BothArms As Boolean
+            Get
+                Return D.Arm = 3
+            End Get
+        End Property
+
+        Public Sub SetMasterArm()
+            D.Arm = 1
+        End Sub
+
+        Public Sub SetSlaveArm()
+            D.Arm = 2
+        End Sub
+
+        Public Sub SetBothArms()
+            D.Arm = 3
+        End Sub
+
+        Public Property Marked As Boolean
+            Get
+                Return D.Marked
+            End Get
+            Set(value As Boolean)
+                D.Marked = value
+            End Set
+        End Property
+
+        Private Function Part(Of T)(make As Func(Of T)) As T
+            Dim o As Object = Nothing
+            If Not D.Parts.TryGetValue(GetType(T), o) Then
+                o = make()
+                D.Parts(GetType(T)) = o
+            End If
+            Return DirectCast(o, T)
+        End Function
+
+        Public ReadOnly Property FeatureCommand As FeatCmd
+            Get
+                Return Part(Function() New FeatCmd(D))
+            End Get
+        End Property
+
+        Public ReadOnly Property DimensionCommand As DimensionCmd
+            Get
+                Return Part(Function() New DimensionCmd(Parent, D))
+            End Get
+        End Property
+
+        Public ReadOnly Property CommentCommand As Comment Implements ICommand.CommentCommand
+            Get
+                Return Part(Function() New Comment)
+            End Get
+        End Property
+
+        Public ReadOnly Property FlowControlCommand As FlowControlCmd
+            Get
+                Return Part(Function() New FlowControlCmd(D))
+            End Get
+        End Property
+
+        Public ReadOnly Property ActiveTipCommand As ActiveTip
+            Get
+                Return Part(Function() New ActiveTip)
+            End Get
+        End Property
+
+        Public ReadOnly Property AlignmentCommand As AlignCmd
+            Get
+                Return Part(Function() New AlignCmd)
+            End Get
+        End Property
+
+        Public ReadOnly Property MoveCommand As MoveCmd
+            Get
+                Return Part(Function() New MoveCmd(D))
+            End Get
+        End Property
+
+        ' Field texts are kept by field type and index; the ID field is the command's ID.
+        Public Function GetText(f As ENUM_FIELD_TYPES, i As Integer) As String
+            If f = ENUM_FIELD_TYPES.FIELD_ID OrElse f = ENUM_FIELD_TYPES.ENUM_FIELD_LABEL Then Return D.ID
+            Return D.Text(f, i)
+        End Function
+
+        Public Sub PutText(s As String, f As ENUM_FIELD_TYPES, i As Integer)
+            If f = ENUM_FIELD_TYPES.FIELD_ID OrElse f = ENUM_FIELD_TYPES.ENUM_FIELD_LABEL Then
+                ID = s
+            Else
+                D.SetText(f, i, If(s, ""))
+            End If
+        End Sub
+
+        Public Sub SetExpression(expr As String, f As ENUM_FIELD_TYPES, i As Integer)
+            PutText(expr, f, i)
+        End Sub
+
+        Public Sub SetToggleString(v As Integer, f As ENUM_FIELD_TYPES, Optional i As Integer = 0) Implements ICommand.SetToggleString
+            D.Toggles(CInt(f) & "/" & i) = v
+        End Sub
+
+        Public Function GetToggleValue(f As ENUM_FIELD_TYPES, Optional i As Integer = 0) As Integer Implements ICommand.GetToggleValue
+            Dim v As Integer
+            D.Toggles.TryGetValue(CInt(f) & "/" & i, v)
+            Return v
+        End Function
+
+        ' Only a plain number can be solved here; the stand-in has no probe or variable data.
+        Public Function SolveExpression(expr As String) As Variable
+            Dim v As Double
+            If Double.TryParse(expr, NumberStyles.Float, CultureInfo.InvariantCulture, v) Then Return New Variable With {.DoubleValue = v}
+            Throw New NotSupportedException("The stand-in cannot solve " & expr)
+        End Function
+
+        Public Sub Remove()
+            Parent.Remove(D)
+        End Sub
+
+        ' Display and execution happen in the host program; nothing to do in memory.
+        Public Sub ReDraw() Implements ICommand.ReDraw
+        End Sub
+
+        Public Sub Dialog()
+        End Sub
+
+        Public Sub Execute()
+        End Sub
+
+        Public Sub Compute()
+        End Sub
+    End Class
+
+    Public Class FeatCmd
+        Implements IFeatCmd
+        Private ReadOnly D As CommandData
+        Private ReadOnly Data As New Dictionary(Of String, Double())
+
+        Friend Sub New(d As CommandData)
+            Me.D = d
+        End Sub
+
+        Public Property ID As String
+            Get
+                Return D.ID
+            End Get
+            Set(value As String)
+                D.ID = If(value, "")
+            End Set
+        End Property
+
+        Public Property UsePin As Boolean
+        Public Property Inner As Boolean
+        Public Property DCCFindNomsMode As Boolean
+        Public Property Thickness As Double
+        Public Property StartAngle As Double
+        Public Property Depth As Double
+        Public Property TheoDiam As Double
+        Public Property TheoLength As Double
+        Public Property AutoMoveDistance As Double
+
+        ' Data are kept by data type and dataset; coordinate system, alignment and plane are not used.
+        Public Sub PutData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) Implements IFeatCmd.PutData
+            Data(CInt(t) & "/" & CInt(ds)) = {pd.X, pd.Y, pd.Z}
+        End Sub
+
+        Public Function GetData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) As Boolean Implements IFeatCmd.GetData
+            Dim v As Double() = Nothing
+            If Not Data.TryGetValue(CInt(t) & "/" & CInt(ds), v) Then Return False
+            pd.XYZ(v(0), v(1), v(2))
+            Return True
+        End Function
+
+        ' Reads the data put under data type a and dataset b.
+        Public Sub GetPoint(a As Integer, b As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double)
+            Dim v As Double() = Nothing
+            If Data.TryGetValue(a & "/" & b, v) Then
+                x = v(0) : y = v(1) : z = v(2)
+            End If
+        End Sub
+
+        ' Reads the data put under the data type numbered like t, in dataset ds.
+        Public Sub GetVector(t As FVECTOR_TYPES, ds As FDATA_DATASET, ByRef i As Double, ByRef j As Double, ByRef k As Double)
+            GetPoint(t, ds, i, j, k)
+        End Sub
+    End Class
+
+    Public Class DimensionCmd
+        Private ReadOnly P As Commands
+        Private ReadOnly D As CommandData
+
+        Friend Sub New(p As Commands, d As CommandData)
+            Me.P = p
+            Me.D = d
+        End Sub
+
+        Public ReadOnly Property Parent As Command
+            Get
+                Return New Command(P, D)
+            End Get
+        End Property
+
+        Public Property ID As String
+            Get
+                Return D.ID
+            End Get
+            Set(value As String)
+                D.ID = If(value, "")
+            End Set
+        End Property
+
+        ' The referenced features are the command's FIELD_ENT1 texts 1 to 3.
+        Public Property Feat1 As String
+            Get
+                Return D.Text(ENUM_FIELD_TYPES.FIELD_ENT1, 1)
+            End Get
+            Set(value As String)
+                D.SetText(ENUM_FIELD_TYPES.FIELD_ENT1, 1, If(value, ""))
+            End Set
+        End Property
+
+        Public Property Feat2 As String
+            Get
+                Return D.Text(ENUM_FIELD_TYPES.FIELD_ENT1, 2)
+            End Get
+            Set(value As String)
+                D.SetText(ENUM_FIELD_TYPES.FIELD_ENT1, 2, If(value, ""))
+            End Set
+        End Property
+
+        Public Property Feat3 As String
+            Get
+                Return D.Text(ENUM_FIELD_TYPES.FIELD_ENT1, 3)
+            End Get
+            Set(value As String)
+                D.SetText(ENUM_FIELD_TYPES.FIELD_ENT1, 3, If(value, ""))
+            End Set
+        End Property
+
+        Public Property NOMINAL As Double
+        Public Property Plus As Double
+        Public Property Minus As Double
+        Public Property Measured As Double
+        Public Property AXIS As ENUM_DIM_AXISTYPE
+        Public Property Units As UNITTYPE
+        Public Property ArrowMultiplier As Double
+        Public Property GraphicalAnalysis As Boolean
+        Public Property TextualAnalysis As Boolean
+        Public Property ParallelPerpendicular As ENUM_DIM_PERP_PARALLEL
+
+        Public Function GetReferencedFeature(i As Integer) As Command
+            Return P.Item(D.Text(ENUM_FIELD_TYPES.FIELD_ENT1, i))
+        End Function
+    End Class
+
+    Public Class Comment
+        Implements IComment
+        Private ReadOnly Lines As New List(Of String)
+
+        Public Property CommentType As ENUM_PCD_COMMENT_TYPES
+
+        Public Sub SetLine(i As Integer, s As String)
+            While Lines.Count < i
+                Lines.Add("")
+            End While
+            Lines(i - 1) = If(s, "")
+        End Sub
+
+        Public Sub AddLine(s As String)
+            Lines.Add(If(s, ""))
+        End Sub
+
+        ' Lines are 1-based; a line past the last is "".
+        Public Function GetLine(i As Integer) As String Implements IComment.GetLine
+            Return If(i >= 1 AndAlso i <= Lines.Count, Lines(i - 1), "")
+        End Function
+    End Class
+
+    Public Class FlowControlCmd
+        Private ReadOnly D As CommandData
+
+        Friend Sub New(d As CommandData)
+            Me.D = d
+        End Sub
+
+        ' A label's name is its command ID.
+        Public Property Label As String
+            Get
+                Return D.ID
+            End Get
+            Set(value As String)
+                D.ID = If(value, "")
+            End Set
+        End Property
+    End Class
+
+    Public Class ActiveTip
+        Private ReadOnly Shank(2) As Double
+
+        Public Property TipID As String = ""
+
+        Public Sub SetShankVector(i As Double, j As Double, k As Double)
+            Shank(0) = i : Shank(1) = j : Shank(2) = k
+        End Sub
+    End Class
+
+    Public Class AlignCmd
+        Public ReadOnly Property CadToPartMatrix As New DmisMatrix
+    End Class
+
+    ' The stand-in has one coordinate system, so both transformations leave the data as they are.
+    Public Class DmisMatrix
+        Public Sub TransformDataForward(pd As PointData, Optional t As ENUM_TRANSFORMATION_TYPES = 0)
+        End Sub
+
+        Public Sub TransformDataBack(pd As PointData, t As ENUM_TRANSFORMATION_TYPES, plane As ENUM_PLANE_TYPE)
+        End Sub
+    End Class
+
+    ' A move's position is the command's fields 7, 8 and 9 (index 1), the ones callers edit as text.
+    Public Class MoveCmd
+        Private ReadOnly D As CommandData
+
+        Friend Sub New(d As CommandData)
+            Me.D = d
+        End Sub
+
+        Public Property XYZ As PointData
+            Get
+                Dim p As New PointData
+                p.XYZ(Num(7), Num(8), Num(9))
+                Return p
+            End Get
+            Set(value As PointData)
+                D.SetText(7, 1, value.X.ToString("R"))
+                D.SetText(8, 1, value.Y.ToString("R"))
+                D.SetText(9, 1, value.Z.ToString("R"))
+            End Set
+        End Property
+
+        Private Function Num(f As Integer) As Double
+            Dim v As Double
+            Double.TryParse(D.Text(f, 1), v)
+            Return v
+        End Function
+    End Class
+
+    Public Class Variable
+        Public Property DoubleValue As Double
+    End Class
+
+    ' I, J and K are the same values as X, Y and Z: callers put vectors in with XYZ and read I, J, K.
+    <ProgId("PCDLRN.PointData")>
+    Public Class PointData
+        Public Property X As Double
+        Public Property Y As Double
+        Public Property Z As Double
+
+        Public Property I As Double
+            Get
+                Return X
+            End Get
+            Set(value As Double)
+                X = value
+            End Set
+        End Property
+
+        Public Property J As Double
+            Get
+                Return Y
+            End Get
+            Set(value As Double)
+                Y = value
+            End Set
+        End Property
+
+        Public Property K As Double
+            Get
+                Return Z
+            End Get
+            Set(value As Double)
+                Z = value
+            End Set
+        End Property
+
+        Public Sub XYZ(x As Double, y As Double, z As Double)
+            Me.X = x
+            Me.Y = y
+            Me.Z = z
+        End Sub
+    End Class
+
+End Namespace
