@@ -177,7 +177,7 @@ Module Module_ChangeManagerCompare
 
             ' The worker runs on a pool thread, so the workspace culture is set here for the
             ' localized texts read during the comparison.
-            System.Threading.Thread.CurrentThread.CurrentUICulture = i_VM_Workspace.IXVIVANMessSettings.CurrentCulture
+            System.Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(If(i_VM_Workspace.IXVIVANMessSettings.SelectedLanguage = "de", "de-DE", "en-US"))
 
             ' The error, warning and message lists are cleared at the start, so they show only
             ' this run's results.

@@ -155,7 +155,7 @@ Module Module_CreateMesselemente
                     While Not sr.EndOfStream
                         Dim lineFromFile = sr.ReadLine()
                         Dim strTmp As String = String.Empty
-                        For Each chr In lineFromFile
+                        For Each chr As Char In lineFromFile
                             ' Tabs are control characters too and are dropped, not expanded, so
                             ' every fixed column after a tab moves left, including the line number
                             ' read from columns 60–62.

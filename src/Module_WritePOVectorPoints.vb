@@ -128,7 +128,7 @@ Module Module_WritePOVectorPoints
         End Get
     End Property
 
-    Public ReadOnly Property Localize() As Localize
+    Public ReadOnly Property Localize() As ViewModel.Localize
         Get
             Return i_VM_Workspace.Localize
         End Get

@@ -607,7 +607,7 @@ Public Class IXVIVANMessKopfdaten
         End Get
         Set(value As String)
             _VersionsNr = value
-            NotifyPropertyChanged("VersionsNr")
+            NotifyPropertyChanged("VersionNr")
         End Set
     End Property
 #End Region 'Properties - AenderungsNr. / AenderungsIndex / Versions-Nr.

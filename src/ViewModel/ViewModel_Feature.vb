@@ -233,7 +233,7 @@ Namespace ViewModel
                 Module_CreateMesselemente.IstErsterKommentarNachKopfdaten = False
 
                 If SOLDefinition IsNot Nothing Then
-                    For index = 0 To SOLDefinition.Count - 1
+                    For index As Integer = 0 To SOLDefinition.Count - 1
                         ' Each comment line is tried as the start of an element; lines that give
                         ' Nothing are skipped.
                         Dim IXVIVANMessFeature As IXVIVANMessElement = Module_CreateMesselemente.Find_IXVIVANMessFeature(SOLDefinition.Item(index), SOLDefinition, index, _ViewModelM_Workspace)
@@ -331,6 +331,7 @@ Namespace ViewModel
             End Get
         End Property
 
+        Private _F9 As RelayCommand
 #Disable Warning IDE1006 ' Naming Styles
         ''' <summary>
         ''' Created once and cached. Opens the dialog of the feature's _SK label command on a
@@ -389,6 +390,7 @@ Namespace ViewModel
 #End Region
 #Region "<Command_UndoMappen>"
 
+        Private _Command_UndoMappen As RelayCommand
         ReadOnly Property Command_UndoMappen() As RelayCommand
 
             Get

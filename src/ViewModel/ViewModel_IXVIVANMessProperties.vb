@@ -250,7 +250,7 @@ Namespace ViewModel
             End Get
             Set(value As Boolean)
                 Settings.IsAutoAssignArmEnvironment = value
-                OnPropertyChanged("IsAssignArmEnvironmentDuringImport")
+                OnPropertyChanged(NameOf(IsAutoAssignArmEnvironment))
                 SerializeSettings(NameOf(IsAutoAssignArmEnvironment)) 'save changed
             End Set
         End Property
@@ -288,7 +288,7 @@ Namespace ViewModel
                     End If
                 End If
 
-                OnPropertyChanged("IDTyp")
+                OnPropertyChanged(NameOf(IDType))
                 SerializeSettings("IDTyp") 'save changed AND FIRE CHANGED EVENT!
 
             End Set

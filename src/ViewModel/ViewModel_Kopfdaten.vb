@@ -85,6 +85,7 @@ Namespace ViewModel
 
 #Region "Commands"
 
+        Private _Command_OpenSOLFile As RelayCommand
         ''' <summary>
         ''' Kept out of XML serialization. The command is created on first read and reused
         ''' afterwards.

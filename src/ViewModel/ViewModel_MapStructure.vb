@@ -762,6 +762,7 @@ Namespace ViewModel
 
 #Region " C O M M A N D S "
 
+        Private _Command_MarkAll As RelayCommand
         ''' <summary>
         ''' Marks all mapped items in datagrid, unmarks the others
         ''' </summary>
@@ -790,6 +791,7 @@ Namespace ViewModel
             End Get
         End Property
 
+        Private _Command_UnmarkAll As RelayCommand
         ''' <summary>
         ''' Unmarks all Items in datagrid
         ''' </summary>
@@ -810,6 +812,7 @@ Namespace ViewModel
             End Get
         End Property
 
+        Private _Command_MarkSelected As RelayCommand
         ''' <summary>
         ''' Marks selected mapped Items in datagrid
         ''' </summary>
@@ -846,6 +849,7 @@ Namespace ViewModel
             End Get
         End Property
 
+        Private _Command_UnMarkSelected As RelayCommand
         ''' <summary>
         ''' Unmarks selected Items in datagrid
         ''' </summary>
@@ -871,6 +875,7 @@ Namespace ViewModel
         End Property
 
 
+        Private _Command_OpenSOLFile As RelayCommand
         <XmlIgnore()>
         Public ReadOnly Property Command_OpenSOLFile() As RelayCommand
             Get
@@ -899,15 +904,6 @@ Namespace ViewModel
 
 
 #Region " I A v a l o n P a n e "
-        Public Enum ENUM_AVALONTHEME
-            AERO
-            VS2010
-            METRO
-            EXPRESSION_DARK
-            EXPRESSION_LIGHT
-            GENERICTHEME
-        End Enum
-
         Public Property ContentId As String Implements AvalonDock.Presentation.ViewModel.IAvalonPane.ContentId
 
         Public Property IconSource As ImageSource Implements AvalonDock.Presentation.ViewModel.IAvalonPane.IconSource
@@ -1009,5 +1005,14 @@ Namespace ViewModel
 #End Region
 
     End Class
+
+    Public Enum ENUM_AVALONTHEME
+        AERO
+        VS2010
+        METRO
+        EXPRESSION_DARK
+        EXPRESSION_LIGHT
+        GENERICTHEME
+    End Enum
 
 End Namespace
