@@ -931,6 +931,7 @@ Public Class IXVIVANMessWrite
                     dimCmd.AXIS = ENUM_DIM_AXISTYPE.DIM_AXIS_NONE
             End Select
 
+            Dim d = cmds.Item(sDimID)
 
             cmd.PutText(sDimID, ENUM_FIELD_TYPES.FIELD_ID, 0)
             cmd.SetExpression(sRefFeat1, ENUM_FIELD_TYPES.FIELD_ENT1, 1)
