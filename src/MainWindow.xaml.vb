@@ -28,10 +28,12 @@ Public Class MainWindow
         Dim o_clsFunc As String = String.Format("{0} - Sub New()", ConstClassName)
 
         Try
-            ' Sets DataContext before the back-reference; VM_Workspace is not assigned on this
-            ' path.
+            ' Sets DataContext before the back-reference; the recent-file handlers and the search
+            ' provider use the same workspace through m_VM_Workspace.
             Me.DataContext = _WorkspacePresenter
             _WorkspacePresenter.MainWindow = Me
+            m_VM_Workspace = _WorkspacePresenter
+            VM_Workspace = _WorkspacePresenter
         Catch ex As Exception
             MessageBox.Show(ex.Message, o_clsFunc, MessageBoxButton.OK, MessageBoxImage.Warning)
         End Try
