@@ -1602,7 +1602,7 @@ Public Class IXVIVANMessKopfdaten
                     If sLine.StartsWith("IXVIVAN-MESS  : ") Then
 
                         ' ----------------------------------
-                        Dim Ms As String = sLine.Substring(12, (sLine.Length) - 12)
+                        Dim Ms As String = sLine.Substring(16, (sLine.Length) - 16)
                         ' ----------------------------------
                         Read_HeaderFromPP.Add(Ms)
                         ' ----------------------------------

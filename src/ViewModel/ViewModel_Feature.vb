@@ -2540,7 +2540,7 @@ Namespace ViewModel
                             For i As Integer = 1 To 15
                                 Dim hh As String = temp.GetLine(i)
                                 If hh.StartsWith("IXVIVAN-MESS  : ") Then
-                                    hh = hh.Substring(12)
+                                    hh = hh.Substring(16)
                                     CommentList.Add(hh)
 
                                 End If
