@@ -101,12 +101,17 @@ Partial Public Class Application
 
             Dim _Localize As ViewModel.Localize = New ViewModel.Localize(_IXVIVANMessProperties.SelectedLanguage)
 
+            ' The export runs inside the workspace constructor; closing its dialogs must not end
+            ' the program before the export is done.
+            Me.ShutdownMode = ShutdownMode.OnExplicitShutdown
             ' The workspace gets the same reader and settings instance that set the culture above.
             Dim VM_Workspace As ViewModel_Workspace = New ViewModel_Workspace(_IXVIVANMessProperties, SettingsReader, _Localize)
-            ' In export mode nothing after this runs, so MainWindow is never created.
+            ' In export mode MainWindow is never created; the export is done, so the program ends.
             If VM_Workspace.VM_Settings.IsExportToIST = True Then
+                Shutdown()
                 Exit Sub ' Export without Window
             End If
+            Me.ShutdownMode = ShutdownMode.OnLastWindowClose
 
             Dim oMainWindow = New MainWindow(VM_Workspace)
             oMainWindow.Show()
