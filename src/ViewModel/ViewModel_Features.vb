@@ -201,9 +201,12 @@ Namespace ViewModel
         Public Property SelectedFeatures As Common.MTObservableCollection.MTObservableCollection(Of ViewModel_Feature)
             Get
                 ' Each read refreshes CollectionView_SelectedFeatures so that its filter re-checks
-                ' IsSelectedItem. The value returned is the separate _SelectedFeatures collection,
-                ' not that view.
+                ' IsSelectedItem, and returns the rows that view then holds.
                 Me.CollectionView_SelectedFeatures.Refresh()
+                _SelectedFeatures = New Common.MTObservableCollection.MTObservableCollection(Of ViewModel_Feature)
+                For Each _Feature As ViewModel_Feature In Me.CollectionView_SelectedFeatures
+                    _SelectedFeatures.Add(_Feature)
+                Next
                 Return _SelectedFeatures
             End Get
             Set(ByVal value As Common.MTObservableCollection.MTObservableCollection(Of ViewModel_Feature))
@@ -616,9 +619,7 @@ Namespace ViewModel
 
                             Try
                                 Trace.Write("Command_MarkSelected")
-                                ' Reading SelectedFeatures also refreshes the selection view. If
-                                ' _SelectedFeatures is Nothing, the loop throws and the Catch
-                                ' reports it.
+                                ' Reading SelectedFeatures also refreshes the selection view.
                                 Dim SelectedList As IList = SelectedFeatures
                                 For Each Feature As ViewModel_Feature In SelectedList
                                     Feature.IsMarkedToWrite = True
