@@ -676,9 +676,9 @@ Namespace ViewModel
                 _IsMarkedToWrite = value
 
                 ' MarkedItems takes only features that are neither in PP already nor change
-                ' features. Every feature is removed from it on False.
+                ' features, each once. Every feature is removed from it on False.
                 If IsAlreadyPresentInPP = False AndAlso VM_Status.IsChangeFeature = False Then
-                    If value Then VM_Features.MarkedItems.Add(Me)
+                    If value AndAlso Not VM_Features.MarkedItems.Contains(Me) Then VM_Features.MarkedItems.Add(Me)
                 End If
                 If value = False Then VM_Features.MarkedItems.Remove(Me)
 
