@@ -856,10 +856,9 @@ Public Class ViewModel_Workspace : Implements INotifyPropertyChanged
                     Exit Sub
                 Else
                     Me.VM_PCD.IsPPAccessible = True
-                    ' The part program view model is only created when none exists. A switch
-                    ' between part programs that never passes through "no active program" keeps
-                    ' the earlier instance.
-                    If Me.VM_ActivePartProgram Is Nothing Then
+                    ' The part program view model is created when none exists or when PC-DMIS has
+                    ' switched to another part program.
+                    If Me.VM_ActivePartProgram Is Nothing OrElse Not String.Equals(Me.VM_ActivePartProgram.FullName, Me.VM_PCD.PCD.ActivePartProgram.FullName) Then
                         Me.VM_ActivePartProgram = New ViewModel_FileInfo(New FileInfo(Me.VM_PCD.PCD.ActivePartProgram.FullName), Me)
                     End If
                     Me.VM_MainWindow.VM_StatusBar.BlinkStatus = UserControl_BlinkLed.ENUM_BLINK_STATUS.BLINK_OFF
