@@ -75,6 +75,11 @@ Namespace Common.HexagonLicensingPresenter.ViewModel
         Public ReadOnly Property Title As String
         Public ReadOnly Property PCD As PCDLRN.Application
 
+        ''' <summary>Closes the document: sends ClosePaneMessage, on which the program drops it from its documents.</summary>
+        Public ReadOnly Property CloseCommand As System.Windows.Input.ICommand = New Global.CommunityToolkit.Mvvm.Input.RelayCommand(
+            Sub() Global.CommunityToolkit.Mvvm.Messaging.IMessengerExtensions.Send(Global.CommunityToolkit.Mvvm.Messaging.WeakReferenceMessenger.Default,
+                      New Global.AvalonDock.Presentation.Messages.ClosePaneMessage(GetType(ClsLicenceInformationView))))
+
         Public Sub New(csv As HexagonLicensing.HexagonLicensingClass, ixv As HexagonLicensing.HexagonLicensingClass, hull As HullLicenseViewModel, title As String, pcd As PCDLRN.Application)
             LicenseCSV = csv
             LicenseIXVIVAN = ixv
