@@ -69,19 +69,23 @@ Module Module_CreateMesselemente
 
             i_VM_Workspace._Documents.Clear()
 
-            ' PCD is hidden during the import unless the workspace asks to keep it visible. The
-            ' completion handler's Finally shows it again in every case.
-            If Not VM_Workspace.IsPCDVisible Then
-                If i_VM_Workspace.VM_PCD.PCD IsNot Nothing Then CType(i_VM_Workspace.VM_PCD.PCD, PCDLRN.IApplication).Visible = False
-            End If
-
-
             If Not VM_Workspace.IsIXVIVANConverterLizensePresent() Then
                 Dim msg As String = StringRes.Read_ResX(i_VM_Workspace.VM_Settings.SelectedLanguage, "msgOperationNotAllowedWithoutIXVIVANLicense")
                 Dim msgtitle As String = StringRes.Read_ResX(i_VM_Workspace.VM_Settings.SelectedLanguage, "msgDongleOptionIXVIVANIsMissing")
                 MessageBox.Show(msg, msgtitle, MessageBoxButton.OK, MessageBoxImage.Error)
                 Exit Try
             End If
+
+            ' PCD is hidden during the import unless the workspace asks to keep it visible. The
+            ' completion handler's Finally shows it again, so it is hidden only after the licence
+            ' check has passed.
+            If Not VM_Workspace.IsPCDVisible Then
+                If i_VM_Workspace.VM_PCD.PCD IsNot Nothing Then CType(i_VM_Workspace.VM_PCD.PCD, PCDLRN.IApplication).Visible = False
+            End If
+            ' A new map structure before the worker starts, so the SNR/Region/Bereich lists that
+            ' Read_SOLDefinitions fills are the ones the workspace keeps.
+            i_VM_Workspace.VM_MapStructure = New ViewModel_MapStructure(i_VM_Workspace)
+
 
             AddHandler i_AsyncWorker.ProgressChanged, AddressOf BwAsync_ProgressChanged_CreateMesselemente
             AddHandler i_AsyncWorker.RunWorkerCompleted, AddressOf BwAsync_RunWorkerCompleted_CreateMesselemente
@@ -223,8 +227,6 @@ Module Module_CreateMesselemente
                     End If
                     i_VM_Workspace.VM_Features.UpdateFilterOnFeaturesCollection()
                 End If
-                i_VM_Workspace.VM_MapStructure = New ViewModel_MapStructure(i_VM_Workspace)
-
                 Dim vm_Kopfdaten As New ViewModel_Kopfdaten(i_VM_Workspace.IXVIVANMessKopfdaten, i_VM_Workspace)
                 i_VM_Workspace._Documents.Add(vm_Kopfdaten)
 
@@ -297,6 +299,7 @@ Module Module_CreateMesselemente
             Dim ListOfLines As New List(Of String)
             Dim SOLLineCount As Integer = SOLFileLines.Count
             Dim iCnt As Integer
+            VM_Workspace.VM_Features.Features_Dictionary.Clear()
             For iCnt = 0 To SOLFileLines.Count - 1
                 Dim EachLine As String = SOLFileLines(iCnt)
                 ' VB "/" divides in floating point, and the assignment rounds to even. With 1000
@@ -307,8 +310,6 @@ Module Module_CreateMesselemente
                 Dim CustomClass As New ClsStatusBarInfo()
                 CustomClass.Message = VM_Workspace.Localize.StatusBarMessages.EinlesenSOLDatei
                 Loc_AsyncWorker.ReportProgress(IValue, CustomClass)
-
-                VM_Workspace.VM_Features.Features_Dictionary.Clear()
 
                 ' Indices 0–20, the first 21 lines, go to the header unparsed; parsing starts at
                 ' index 21.
