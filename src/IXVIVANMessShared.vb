@@ -490,7 +490,7 @@ Public Class IXVIVANMessShared
 
             'FMK
             If (pubActFMKName.Present = True) Then
-                OneMessElement.FMKName = pubActFMKName
+                OneMessElement.FMKName = pubActFMKName.Clone
                 pubActFMKName.Present = False
             End If
 
