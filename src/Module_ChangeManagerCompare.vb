@@ -481,9 +481,9 @@ Module Module_ChangeManagerCompare
 
                 ' The error is attached to the header placeholder so that it appears in the
                 ' feature list.
-                Dim VM_Error = New ViewModel_Error(MissingLabel, -1, ENUM_STATUS.STATUS_ERROR, "Label is missing - Fehler in der Stukturierung der Kopfdaten", ENUM_STATUS_TYPE.STATUS_MANDATORYROLENANE_MISSING, i_VM_Workspace.VM_PCD.PCD.ActivePartProgram.Name, i_VM_HeaderFeature)
+                Dim VM_Error = New ViewModel_Error(MissingLabel, -1, ENUM_STATUS.STATUS_ERROR, "Label is missing - Fehler in der Stukturierung der Kopfdaten", ENUM_STATUS_TYPE.STATUS_MANDATORYROLENANE_MISSING, VM_Header.VM_Workspace.VM_PCD.PCD.ActivePartProgram.Name, i_VM_HeaderFeature)
 
-                i_VM_Workspace.VM_ErrorWarningMessages.VM_Errors.Add(VM_Error)
+                VM_Header.VM_Workspace.VM_ErrorWarningMessages.VM_Errors.Add(VM_Error)
                 Exit Sub
 
 
