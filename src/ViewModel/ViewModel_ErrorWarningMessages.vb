@@ -96,5 +96,13 @@ Namespace ViewModel
             RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
         End Sub
 
+        ''' <summary>
+        ''' The pane's own notices (IsActive, IsSelected, Title ...) go out through this class's
+        ''' PropertyChanged, the one bindings listen to.
+        ''' </summary>
+        Protected Overrides Sub OnPropertyChanged(name As String)
+            On_PropertyChanged(name)
+        End Sub
+
     End Class
 End Namespace
