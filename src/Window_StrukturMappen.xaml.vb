@@ -24,6 +24,10 @@ Public Class Window_StrukturMappen
         End Try
     End Sub
 
+    Private Sub Button_Close_Click(sender As Object, e As RoutedEventArgs) Handles Button_Close.Click
+        Me.DialogResult = False
+    End Sub
+
 #End Region 'Eventhandler
 
 End Class
