@@ -823,11 +823,11 @@ Namespace ViewModel
                     _Command_MarkSelected = New RelayCommand(Sub(a)
                                                                  Try
                                                                      Trace.Write("Command_MarkSelected")
-                                                                     ' This uses SelectedFeatures, not
-                                                                     ' SelectedItems_OnlyPPFeatures. Selected features
-                                                                     ' that are not fully mapped keep their current mark
-                                                                     ' rather than being cleared.
-                                                                     Dim SelectedList As IList = SelectedFeatures
+                                                                     ' The grid's selection, as UserControl_StrukturMappen
+                                                                     ' hands it on. Selected features that are not fully
+                                                                     ' mapped keep their current mark rather than being
+                                                                     ' cleared.
+                                                                     Dim SelectedList As IList = SelectedItems_OnlyPPFeatures
                                                                      For Each VM_Feature As ViewModel_Feature In SelectedList
                                                                          If VM_Feature.IsMappedFully Then
                                                                              VM_Feature.IsMarkedForMapping = True
@@ -861,7 +861,7 @@ Namespace ViewModel
                                                                    Try
                                                                        Trace.Write("Command_UnMarkSelected")
                                                                        ' Every selected feature is cleared, mapped or not.
-                                                                       For Each VM_Feature As ViewModel_Feature In SelectedFeatures
+                                                                       For Each VM_Feature As ViewModel_Feature In SelectedItems_OnlyPPFeatures
                                                                            VM_Feature.IsMarkedForMapping = False
                                                                        Next
                                                                    Catch ex As Exception
