@@ -99,9 +99,9 @@ Module Module_AutoMappen_Features
                 i_AsyncWorker.ReportProgress(d_counter, StatusBarInfo)
 
                 ' The flags are reset so that a repeated run does not keep marks from a previous
-                ' run.
-                VM_Feature.IsMappedFully = False
+                ' run. The mark goes first, while IsMappedFully still lets it leave the counter.
                 VM_Feature.IsMarkedForMapping = False
+                VM_Feature.IsMappedFully = False
                 VM_Feature.IsMappedByKoordinaten = False
 
                 'Selektiere mappbare Features mit Reset und Abgleich der SOL-Infos

@@ -701,18 +701,18 @@ Namespace ViewModel
 
                 ' Counter_MappedAndMarked counts only fully mapped features. Set IsMappedFully
                 ' before marking, and clear the mark before unsetting IsMappedFully, or the
-                ' counter misses the change.
-                _IsMarkedForMapping = value
+                ' counter misses the change. Setting the mark it already has leaves the counter.
 
                 'Just consider performance in Backend when a feature is marked for mapping and mapped already
                 'Handle count
-                If IsMappedFully Then
+                If IsMappedFully AndAlso value <> _IsMarkedForMapping Then
                     If value Then
                         i_VM_Workspace.VM_MapStructure.Counter_MappedAndMarked += 1
                     Else
                         i_VM_Workspace.VM_MapStructure.Counter_MappedAndMarked -= 1
                     End If
                 End If
+                _IsMarkedForMapping = value
 
                 OnPropertyChanged("IsMarkedForMapping")
             End Set
