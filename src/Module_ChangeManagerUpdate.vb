@@ -340,11 +340,12 @@ Module Module_ChangeManagerUpdate
             Dim UidHeaderEndLabel As UID = Nothing
 
             Start_LabelCmd = LocCmds("BMWMESS_KOPFDATEN_S")
-            Dim LocCmd As Command = Start_LabelCmd
+            Dim LocCmd As Command = LocCmds("BMWMESS_KOPFDATEN_S")
             If LocCmd Is Nothing Then Exit Function
-            ' UIDs are taken before Next and Prev move the command objects in place. At the end
-            ' the commands are fetched again by unique ID, so the ByRef results point at the
-            ' labels and groups rather than wherever the cursors stopped.
+            ' UIDs are taken before Next and Prev move the command objects in place. LocCmd is a
+            ' cursor of its own, so Start_LabelCmd stays on the start label even when a search
+            ' below ends early. At the end the commands are fetched again by unique ID, so the
+            ' ByRef results point at the labels and groups rather than wherever the cursors stopped.
             UidHeaderStartLabel = New UID(Start_LabelCmd)
 
             ' Arm assignment follows the start label. If no arm flag is set, the caller's value
@@ -537,10 +538,12 @@ Module Module_ChangeManagerUpdate
                 End If
 
                 'Schreiben der Kopfdaten
+                ' Progress goes to this module's worker only while it runs; a finished worker
+                ' (from an earlier update, when called from the IST dialog) refuses reports.
                 Write_Header(CmdGroupStart,
                              Header,
                              curVM_Workspace,
-                             i_AsyncWorker,
+                             If(i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy, i_AsyncWorker, Nothing),
                              isCheckBoxGroup,
                              LastGroup_StartCmd
                              )
