@@ -459,7 +459,7 @@ Namespace ViewModel
         With ofdSaveIST
           .InitialDirectory = lastUsedDirectoryName.FullName
           .Title = ISTTitel
-          .EnsureFileExists = True
+          .EnsureFileExists = False
           .ShowPlacesList = True
 
 
