@@ -455,7 +455,9 @@ Namespace PCDLRN
 
         Public Function GetData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) As Boolean Implements IFeatCmd.GetData
             Dim v As Double() = Nothing
-            If Not Data.TryGetValue(CInt(t) & "/" & CInt(ds), v) Then Return False
+            ' A target (dataset 27) never put follows the nominal (dataset 2), as the host's TARG follows THEO.
+            If Not Data.TryGetValue(CInt(t) & "/" & CInt(ds), v) AndAlso
+               Not (CInt(ds) = 27 AndAlso Data.TryGetValue(CInt(t) & "/2", v)) Then Return False
             pd.XYZ(v(0), v(1), v(2))
             Return True
         End Function
