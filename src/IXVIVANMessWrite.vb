@@ -364,11 +364,9 @@ Public Class IXVIVANMessWrite
                     End If
                     If sW_Axis = "W" Then
 
-                        ' The W dimension kind follows the second numeric record, so that record
-                        ' must exist. With only one record the indexer throws and the warning is
-                        ' shown. In that case neither the K102 dimensions nor the closing R
-                        ' command are written. K002 and K003 add no W dimension.
-                        Select Case PPFeature.NummerischeDaten(1).strK
+                        ' The W dimension kind follows the element's own K code in the first
+                        ' numeric record. K002 and K003 add no W dimension.
+                        Select Case PPFeature.NummerischeDaten(0).strK
                             '********************************************************
                             '2D-Sollmaße
                             '********************************************************
