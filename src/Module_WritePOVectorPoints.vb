@@ -145,7 +145,7 @@ Module Module_WritePOVectorPoints
             Dim FeatureCount As Integer
             ' FeatureCount counts every marked feature, including ones skipped later. If nothing
             ' is marked, the loop below never runs, so there is no division by zero.
-            For Each VM_Feature As ViewModel_Feature In VM_Features.Ungrouped
+            For Each VM_Feature As ViewModel_Feature In VM_Features
                 If VM_Feature.IsMarkedToWrite Then
                     FeatureCount += 1
                     List_FeaturesToBeWritten.Add(VM_Feature)
@@ -178,6 +178,8 @@ Module Module_WritePOVectorPoints
                     ' feature. The point written later still takes its surface vector from the
                     ' feature itself.
                     IXVIVANMessElement.Feature.SurfVector = -VM_FeatureToBeWritten.IXVIVANMessFeature.Feature.SurfVector
+                Else
+                    IXVIVANMessElement.Feature.SurfVector = VM_FeatureToBeWritten.IXVIVANMessFeature.Feature.SurfVector
                 End If
 
                 ' This value becomes the tip shank vector passed to Write_TipAndVectorPoint.
