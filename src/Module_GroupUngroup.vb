@@ -376,8 +376,8 @@ Module Module_GroupUngroup
                         c_Group_Kopfdaten.StartLabelID = String.Empty
 
                         Continue For
-                    ' Unlike other non-feature commands, comments fall through to the label checks
-                    ' below.
+                    ' Unlike other non-feature commands, the labels (pcdTypeComment) fall through to
+                    ' the label checks below.
                     Case PCDLRN.OBTYPE.pcdTypeComment
                         '   Comments are at two positions::
                         '       At the very beginning with a unique coordinatesystem: V0
@@ -439,7 +439,7 @@ Module Module_GroupUngroup
                                     c_Group_Missing_Feature.StartLabelID = f_Cmd.ID
                                 End If
                             Else
-                                ' Comments also reach this branch; the feature check keeps them
+                                ' Labels also reach this branch; the feature check keeps them
                                 ' out of the feature-name match.
                                 If f_Cmd.IsFeature Then
                                     f_Groups = m_regexNORDEVIKMessFeature.Matches(f_Cmd.ID)

@@ -6,11 +6,11 @@ Namespace PCDLRN
     Public Enum OBTYPE
         CMD_ALIGNMENT = 21
         CMD_COMMENT = 40
-        pcdTypeComment = 40
         CMD_ACTIVE_TIP = 41
         SET_ACTIVE_TIP = 41
         pcdTypeTip = 41
         CMD_LABEL = 42
+        pcdTypeComment = 42 ' the group scan reads labels back under this name
         PCD_LOCATE_PLANE = 70
         PCD_LOCATE_COORDINATE_SYSTEM = 71
         CONST_MID_POINT = 513
