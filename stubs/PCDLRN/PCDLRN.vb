@@ -55,9 +55,13 @@ Namespace PCDLRN
         Public Property CurrentArm As Integer = 1
         Public ReadOnly Property ConnectedToSlave As Boolean
         Public ReadOnly Property EditWindow As New EditWindow
+        ' Diameter of the active probe tip, PROBEDATA("TDIAM"); 0 is an optical (laser) sensor.
+        Public Property TipDiameter As Double
 
+        ' A new program starts with its start alignment, as the host's programs do.
         Public Sub New()
             Commands = New Commands(Me)
+            Commands.Add(OBTYPE.CMD_ALIGNMENT, True).ID = "STARTUP"
         End Sub
 
         Public Sub ToggleMasterSlaveMode()
@@ -399,6 +403,7 @@ Namespace PCDLRN
         Public Function SolveExpression(expr As String) As Variable
             Dim v As Double
             If Double.TryParse(expr, NumberStyles.Float, CultureInfo.InvariantCulture, v) Then Return New Variable With {.DoubleValue = v}
+            If expr = "PROBEDATA(""TDIAM"")" Then Return New Variable With {.DoubleValue = Parent.Parent.TipDiameter}
             Throw New NotSupportedException("The stand-in cannot solve " & expr)
         End Function
 
