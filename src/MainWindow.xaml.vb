@@ -118,7 +118,11 @@ Public Class MainWindow
     End Sub
 
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        TryCast(DataContext, ViewModel.ViewModel_Workspace)?.Command_LoadedEvent.Execute(Nothing)
+    End Sub
 
+    Private Sub MainWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+        TryCast(DataContext, ViewModel.ViewModel_Workspace)?.Command_ClosingEvent.Execute(Nothing)
     End Sub
 
     Public Property DGV As DataGrid
