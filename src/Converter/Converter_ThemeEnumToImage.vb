@@ -17,9 +17,8 @@ Public Class Converter_ThemeEnumToImage
         Try
 
             If TypeOf (value) Is ENUM_AVALONTHEME Then
-                ' Theme members not listed below return this empty BitmapImage, which has no
-                ' source.
-                Dim bitmapToSet As BitmapImage = New BitmapImage
+                ' Theme members not listed below give no image.
+                Dim bitmapToSet As BitmapImage = Nothing
 
                 Select Case CType(value, ENUM_AVALONTHEME)
 

@@ -65,7 +65,7 @@ Namespace ViewModel
             Me.Title = Me.Localize.DocumentTitle.Features
             ' The pack URI addresses a resource built into the application. TryCast leaves
             ' IconSource Nothing if the converter returns something other than an ImageSource.
-            Me.IconSource = TryCast(ISC.ConvertFromInvariantString("pack://application:,,/Images/SOL.png"), ImageSource)
+            Me.IconSource = TryCast(ISC.ConvertFromInvariantString("pack://application:,,,/Images/SOL.png"), ImageSource)
             ' My.Settings.SelectedFilter must be a valid index into SeletetedFilterSource.
             ' CollectionView_Features is still Nothing here, so the setter only stores the choice
             ' and skips its grouping.

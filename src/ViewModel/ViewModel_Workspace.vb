@@ -892,7 +892,7 @@ Public Class ViewModel_Workspace : Implements INotifyPropertyChanged
                 Me._Command_ClosingEvent = New RelayCommand(Sub()
                                                                 Dim sMethodeName As String = String.Format("{0} - {1}", ConstClassName, "Command_ClosingEvent")
                                                                 Try
-                                                                    Stop
+                                                                    If Debugger.IsAttached Then Stop
                                                                 Catch ex As Exception
                                                                     MessageBox.Show(ex.Message, sMethodeName, MessageBoxButton.OK, MessageBoxImage.Warning)
                                                                 End Try
