@@ -17,9 +17,7 @@ Public Module Module_IXVIVANMessExtensions
 
     <Extension>
     Public Function ToPCDPointData(p As Common.Math.WAI.Point) As PCDLRN.PointData
-        Dim pd As PCDLRN.PointData = CreateObject("PCDLRN.PointData")
-        pd.XYZ(p.X, p.Y, p.Z)
-        Return pd
+        Return Common.Math.WAI.Structures.Point3.CreatePointData(p)
     End Function
 
 End Module
