@@ -396,7 +396,7 @@ Module Module_ExportIST
 
             If i_Errors.Count > 0 Then
                 For Each Ex In i_Errors
-                    MessageBox.Show(Ex.Message, i_VM_Workspace.MainWindow.Title, MessageBoxButton.OK, MessageBoxImage.Warning)
+                    MessageBox.Show(Ex.Message, i_VM_Workspace.VM_MainWindow.Title, MessageBoxButton.OK, MessageBoxImage.Warning)
                 Next
             Else
                 bRet = True

@@ -594,7 +594,7 @@ Namespace ViewModel
           If Write_ISTFile_FromBackgroundWorker(WorkspacePresenter) = True Then
             ' The count shown is IXVIVANMessElementsPP.Count as it stands after writing.
             MessageBox.Show($"{.Localize.Messages.ISTDateiWurdeGeschrieben}{Environment.NewLine & Environment.NewLine}{.Localize.Messages.NumberOfFeaturesThatWereWritten & .IXVIVANMessElementsPP.Count}",
-                                .MainWindow.Title, MessageBoxButton.OK, MessageBoxImage.Information)
+                                .VM_MainWindow.Title, MessageBoxButton.OK, MessageBoxImage.Information)
             ' Setting DialogResult closes the header dialog. WPF allows this only when that window
             ' was opened with ShowDialog.
             .HeaderDialog.DialogResult = True
