@@ -599,8 +599,8 @@ Namespace IXVIVANMessData
             End Get
             Set(ByVal value As String)
                 ' Characters 2–8 of the text are parsed and scaled by 0.01. For example,
-                ' "+0000150" gives "0000150", which becomes 1.5. The first character never enters
-                ' the number. Text shorter than 8 characters raises ArgumentOutOfRangeException,
+                ' "X+000150" gives "+000150", which becomes 1.5: the first character is the axis
+                ' letter, the sign is kept. Text shorter than 8 characters raises ArgumentOutOfRangeException,
                 ' Nothing raises NullReferenceException, and non-numeric text raises
                 ' InvalidCastException. None is caught here.
                 Dim tolx As String = value.Substring(1, 7)

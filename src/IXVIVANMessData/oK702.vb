@@ -1,7 +1,7 @@
 Namespace IXVIVANMessData
 
 ''' <summary>
-''' Upper tolerances for X, Y, Z and D. Each text setter parses its field and also sets the matching
+''' Lower tolerances for X, Y, Z and D. Each text setter parses its field and also sets the matching
 ''' number. Setting a number directly leaves the text unchanged, so the two can differ.
 ''' </summary>
 <Serializable>
@@ -29,9 +29,9 @@ Public Class oK702
             Return _UT_X
         End Get
         Set(value As String)
-            ' Skips the first character and reads the next seven. Text shorter than eight
-            ' characters throws, and so does Nothing. Example: "x0001250" gives 1250 * 0.01 =
-            ' 12.5.
+            ' Skips the first character (the axis letter) and reads the next seven, sign
+            ' included. Text shorter than eight characters throws, and so does Nothing. Example:
+            ' "X-000050" gives -50 * 0.01 = -0.5.
             Dim stochar As String = value.Substring(1, 7)
             ' CDbl follows the current culture and throws on non-numeric text. Because it runs
             ' before either field is stored, a failed parse leaves both the text and the number
