@@ -1588,9 +1588,10 @@ Namespace ViewModel
 
                     PCDCmd.ReDraw()
 
-                    ' Dimensions are redrawn only when both Label_SK and Label_EK exist.
+                    ' Dimensions are redrawn only when both Label_SK and Label_EK exist and a
+                    ' location dimension lies between them.
                     If Label_Group IsNot Nothing AndAlso Label_Ende IsNot Nothing Then
-                        Module_ReadFromPPShortOrLong.GetDimension(IXVIVANMessFeature, cmds.CurrentCommand, Label_Group, Label_Ende).ReDraw()
+                        Module_ReadFromPPShortOrLong.GetDimension(IXVIVANMessFeature, cmds.CurrentCommand, Label_Group, Label_Ende)?.ReDraw()
                     End If
 
 
