@@ -69,9 +69,10 @@ Module Module_VerifyAll
             ' fill them, and they are copied into VM_Errors only after the worker completes.
             i_FeaturesWithMissingLabels = New ViewModel_Errors(VM_Workspace)
             i_FeaturesExistMoreThanOnce = New ViewModel_Errors(VM_Workspace)
-            ' Errors from an earlier run are dropped, so the error document reflects this run
-            ' only.
+            ' Errors and warnings from an earlier run are dropped, so the error and warning
+            ' documents reflect this run only.
             i_VM_Workspace.VM_ErrorWarningMessages.VM_Errors.Clear()
+            i_VM_Workspace.VM_ErrorWarningMessages.VM_Warnings.Clear()
 
             i_VM_Workspace.VM_Features.Remove_DeletionCandidates()
             i_VM_Workspace.VM_MapStructure.Counter_MappedAndMarked = 0
