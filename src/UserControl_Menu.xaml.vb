@@ -44,6 +44,10 @@ Public Class UserControl_Menu
 
             MessageBox.Show(exp.Message, expCaption, MessageBoxButton.OK, MessageBoxImage.Exclamation)
 
+        Finally
+            ' An import that stops before its worker starts (licence refused, missing file) leaves
+            ' nothing else to reset the wait cursor.
+            If m_VM_Workspace IsNot Nothing Then m_VM_Workspace.VM_MainWindow.Cursor = Cursors.Arrow
         End Try
 
     End Sub
