@@ -41,11 +41,11 @@ Public Class ViewModel_Workspace : Implements INotifyPropertyChanged
     Private Const ConstClassName As String = "ViewModel_Workspace"
 
     ''' <summary>
-    ''' Shared by every instance and rooted in the common documents folder of the machine, not the
-    ''' user's profile.
+    ''' Shared by every instance: the folder and file Application writes the log to, in the common
+    ''' documents folder of the machine, not the user's profile.
     ''' </summary>
-    Private Shared __LogfileFolderDirectoryInfo As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments) & "\Contoso\IXVIVANMess")
-    Private Shared __LogfileFileInfo As FileInfo
+    Private Shared __LogfileFolderDirectoryInfo As System.IO.DirectoryInfo = Application.DILogfileFolder
+    Private Shared __LogfileFileInfo As FileInfo = New FileInfo(Application.LogfileName)
 
     Public Property DispatcherTimer_PCD() As DispatcherTimer
         Get
@@ -95,6 +95,7 @@ Public Class ViewModel_Workspace : Implements INotifyPropertyChanged
 
             ' Only the path of the settings reader is kept; the reader itself is not stored.
             Me.SettingsfileFileInfo = New FileInfo(_SettingsReader.FilePath)
+            Me.SettingsfileFolderDirectoryInfo = Me.SettingsfileFileInfo.Directory
 
             ' Wiederherstellen der Sprache aus der application settings 
             My.Settings.SelectedLanguage = IXVIVANMessSettings.SelectedLanguage
