@@ -13,14 +13,12 @@ Namespace Common.MTObservableCollection
         Private ReadOnly _Dispatcher As Dispatcher
 
         Public Sub New()
-            _Dispatcher = Dispatcher.FromThread(System.Threading.Thread.CurrentThread)
-            If _Dispatcher Is Nothing Then
-                Try
-                    _Dispatcher = ApplicationDispatcher()
-                Catch ex As Exception
-                    ' No WPF application here (e.g. a test): notices are raised in place.
-                End Try
-            End If
+            ' The application's (UI) dispatcher, also for a collection made on a worker thread.
+            Try
+                _Dispatcher = ApplicationDispatcher()
+            Catch ex As Exception
+                ' No WPF application here (e.g. a test): notices are raised in place.
+            End Try
         End Sub
 
         Private Shared Function ApplicationDispatcher() As Dispatcher
