@@ -7,10 +7,11 @@ Imports GalraTix.ViewModel
 Partial Public Class UserControl_StrukturMappen
 
     Private Sub DGV_SelectedCellsChanged(sender As Object, e As SelectedCellsChangedEventArgs) Handles DGV.SelectedCellsChanged
-        ' Bidirectional binding sometimes fails, so we handle it manually
-        If e.AddedCells.Count = 1 Then
-            Dim dgv As DataGrid = TryCast(sender, DataGrid)
-            Dim sortedItem = dgv.SelectedCells(0).Item
+        ' Bidirectional binding sometimes fails, so we handle it manually. The grid selects whole
+        ' rows, so a click on a row adds one cell per column; the clicked row's item is taken.
+        Dim dgv As DataGrid = TryCast(sender, DataGrid)
+        If e.AddedCells.Count = dgv.Columns.Count Then
+            Dim sortedItem = e.AddedCells(0).Item
             Dim VMMapStructe = TryCast(dgv.DataContext, ViewModel_MapStructure)
             ' The clicked row item is looked up again in the FeaturesOnlyInPP view, so the view
             ' model receives the instance from its own view.
