@@ -84,6 +84,11 @@ Namespace ViewModel
             ' The predicate runs when the view refreshes, and the SelectedFeatures getter forces a
             ' refresh on every read.
             Me.CollectionView_SelectedFeatures.Filter = AddressOf IsSelectedFilter
+            ' VM_ActivePartProgram and VM_RecentSOLfile only hand on the workspace's file rows, so
+            ' their notices are passed on: the workspace's for a new part program, and
+            ' LastImportedSOLFile's, raised after each import has replaced VM_RecentSOLfile.
+            AddHandler WorkspacePresenter.PropertyChanged, Sub(sender, e) If e.PropertyName = "VM_ActivePartProgram" Then OnPropertyChanged(New PropertyChangedEventArgs("VM_ActivePartProgram"))
+            AddHandler WorkspacePresenter.VM_Settings.IXVIVANMessPropertiesPresenter.PropertyChanged, Sub(sender, e) If e.PropertyName = "LastImportedSOLFile" Then OnPropertyChanged(New PropertyChangedEventArgs("VM_RecentSOLfile"))
 
         End Sub
 
