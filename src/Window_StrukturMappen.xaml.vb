@@ -10,6 +10,7 @@ Public Class Window_StrukturMappen
         InitializeComponent()
         i_VM_Workspace = VM_Workspace
         Me.DataContext = i_VM_Workspace
+        Button_Close.Content = StringRes.Read_ResX(i_VM_Workspace.VM_Settings.SelectedLanguage, "btn_Abbruch.Text")
     End Sub
 
 #Region "Eventhandler"
