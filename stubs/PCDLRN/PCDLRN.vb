@@ -50,16 +50,19 @@ Namespace PCDLRN
     Public Class PartProgram
         Implements IPartProgram
         Public ReadOnly Property Commands As Commands Implements IPartProgram.Commands
-        Public Property Name As String = ""
-        Public Property FullName As String = ""
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property FullName As String
         Public Property CurrentArm As Integer = 1
         Public ReadOnly Property ConnectedToSlave As Boolean
         Public ReadOnly Property EditWindow As New EditWindow
         ' Diameter of the active probe tip, PROBEDATA("TDIAM"); 0 is an optical (laser) sensor.
         Public Property TipDiameter As Double
 
-        ' A new program starts with its start alignment, as the host's programs do.
+        ' A new program has a name and a full path (a .PRG file in the temp folder) and starts with its
+        ' start alignment, as the host's programs do.
         Public Sub New()
+            Name = "PART1.PRG"
+            FullName = IO.Path.Combine(IO.Path.GetTempPath(), Name)
             Commands = New Commands(Me)
             Commands.Add(OBTYPE.CMD_ALIGNMENT, True).ID = "STARTUP"
         End Sub
