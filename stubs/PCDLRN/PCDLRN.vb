@@ -199,8 +199,7 @@ Namespace PCDLRN
 
         Friend Function Neighbour(d As CommandData, forward As Boolean) As CommandData
             Dim i = If(forward, Place(d) + 1, If(List.Contains(d), Place(d), d.Pos) - 1)
-            If i < 0 OrElse i >= List.Count Then Throw New InvalidOperationException("No command " & If(forward, "after", "before") & " this one.")
-            Return List(i)
+            Return If(i < 0 OrElse i >= List.Count, d, List(i))
         End Function
 
         Private Function Wrap(d As CommandData) As Command
@@ -239,7 +238,8 @@ Namespace PCDLRN
             lo = D.Uid
         End Sub
 
-        ' Next and Prev move this object to the neighbouring command; past either end they throw.
+        ' Next and Prev move this object to the neighbouring command; past either end it stays where it
+        ' is, as the host's does.
         Public Sub [Next]() Implements ICommand.Next
             D = Parent.Neighbour(D, True)
         End Sub
