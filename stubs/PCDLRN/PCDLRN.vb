@@ -134,8 +134,9 @@ Namespace PCDLRN
             End Get
         End Property
 
+        ' The host marks a command it adds for execution.
         Public Function Add(type As OBTYPE, autoPosition As Boolean) As Command
-            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid)}
+            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid), .Marked = True}
             Ins = Math.Min(Ins, List.Count)
             List.Insert(Ins, d)
             Ins += 1
