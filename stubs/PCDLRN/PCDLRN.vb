@@ -463,18 +463,24 @@ Namespace PCDLRN
         End Sub
 
         Public Function GetData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) As Boolean Implements IFeatCmd.GetData
-            Dim v As Double() = Nothing
-            ' A target (dataset 27) never put follows the nominal (dataset 2), as the host's TARG follows THEO.
-            If Not Data.TryGetValue(CInt(t) & "/" & CInt(ds), v) AndAlso
-               Not (CInt(ds) = 27 AndAlso Data.TryGetValue(CInt(t) & "/2", v)) Then Return False
+            Dim v = Kept(t, ds)
+            If v Is Nothing Then Return False
             pd.XYZ(v(0), v(1), v(2))
             Return True
         End Function
 
+        ' Data never put in a dataset follow the nominal (dataset 2): the target (27) as the host's TARG
+        ' follows THEO, the measured data (3) as a machine that measures exactly the nominal.
+        Private Function Kept(t As Integer, ds As Integer) As Double()
+            Dim v As Double() = Nothing
+            If Data.TryGetValue(t & "/" & ds, v) OrElse Data.TryGetValue(t & "/2", v) Then Return v
+            Return Nothing
+        End Function
+
         ' Reads the data put under data type a and dataset b.
         Public Sub GetPoint(a As Integer, b As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double)
-            Dim v As Double() = Nothing
-            If Data.TryGetValue(a & "/" & b, v) Then
+            Dim v = Kept(a, b)
+            If v IsNot Nothing Then
                 x = v(0) : y = v(1) : z = v(2)
             End If
         End Sub
@@ -540,7 +546,12 @@ Namespace PCDLRN
         Public Property NOMINAL As Double
         Public Property Plus As Double
         Public Property Minus As Double
-        Public Property Measured As Double
+        ' A machine that measures exactly the nominal.
+        Public ReadOnly Property Measured As Double
+            Get
+                Return NOMINAL
+            End Get
+        End Property
         Public Property AXIS As ENUM_DIM_AXISTYPE
         Public Property Units As UNITTYPE
         Public Property ArrowMultiplier As Double
