@@ -125,15 +125,19 @@ Namespace PCDLRN
     Public Enum FDATA_TYPES
         FDATA_CENTROID = 0
         FDATA_DIR_1 = 1
+        ' J5 puts a circle's diameter (W) or a slot's width under FDATA_DEPTH and a slot's length under
+        ' FDATA_POS_1; they are the diameter (6) and length (14) that J10 puts and TheoDiam/TheoLength
+        ' read, and that the IST export reads under FDATA_X_POSITION (W, K102's Y) and FDATA_BESTFIT_DIA
+        ' (K102's X).
+        FDATA_DEPTH = 6
+        FDATA_X_POSITION = 6
+        FDATA_POS_1 = 14
+        FDATA_BESTFIT_DIA = 14
         FDATA_NORMAL = 19
         FDATA_APPROACH_1 = 200
-        FDATA_BESTFIT_DIA
         FDATA_DEPART_1
-        FDATA_DEPTH
-        FDATA_POS_1
         FDATA_POS_XYZ
         FDATA_SAFE_AXIS
-        FDATA_X_POSITION
         FDATA_ZAXIS
         GEODATA_COORDINATE
         iActLinThick

@@ -453,14 +453,30 @@ Namespace PCDLRN
         Public Property Thickness As Double
         Public Property StartAngle As Double
         Public Property Depth As Double
-        Public Property TheoDiam As Double
-        Public Property TheoLength As Double
+        ' The nominal diameter (a slot's width) and length are the data put under types 6 and 14.
+        Public ReadOnly Property TheoDiam As Double
+            Get
+                Return Nominal(6)(0)
+            End Get
+        End Property
+
+        Public ReadOnly Property TheoLength As Double
+            Get
+                Return Nominal(14)(0)
+            End Get
+        End Property
+
         Public Property AutoMoveDistance As Double
 
-        ' Data are kept by data type and dataset; coordinate system, alignment and plane are not used.
+        ' Data are kept by data type and dataset, dataset 100 as the nominal (2); coordinate system,
+        ' alignment and plane are not used.
         Public Sub PutData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) Implements IFeatCmd.PutData
-            Data(CInt(t) & "/" & CInt(ds)) = {pd.X, pd.Y, pd.Z}
+            Data(Key(t, ds)) = {pd.X, pd.Y, pd.Z}
         End Sub
+
+        Private Shared Function Key(t As Integer, ds As Integer) As String
+            Return t & "/" & If(ds = 100, 2, ds)
+        End Function
 
         Public Function GetData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) As Boolean Implements IFeatCmd.GetData
             Dim v = Kept(t, ds)
@@ -473,8 +489,13 @@ Namespace PCDLRN
         ' follows THEO, the measured data (3) as a machine that measures exactly the nominal.
         Private Function Kept(t As Integer, ds As Integer) As Double()
             Dim v As Double() = Nothing
-            If Data.TryGetValue(t & "/" & ds, v) OrElse Data.TryGetValue(t & "/2", v) Then Return v
+            If Data.TryGetValue(Key(t, ds), v) OrElse Data.TryGetValue(Key(t, 2), v) Then Return v
             Return Nothing
+        End Function
+
+        ' The nominal data of type t; 0 when none was put.
+        Friend Function Nominal(t As Integer) As Double()
+            Return If(Kept(t, 2), {0.0, 0.0, 0.0})
         End Function
 
         ' Reads the data put under data type a and dataset b.
