@@ -124,6 +124,7 @@ Namespace PCDLRN
 
     Public Enum FDATA_TYPES
         FDATA_CENTROID = 0
+        GEODATA_COORDINATE = 0 ' the distance dimensions read their features' centroids under this name
         FDATA_DIR_1 = 1
         ' J5 puts a circle's diameter (W) or a slot's width under FDATA_DEPTH and a slot's length under
         ' FDATA_POS_1; they are the diameter (6) and length (14) that J10 puts and TheoDiam/TheoLength
@@ -139,7 +140,6 @@ Namespace PCDLRN
         FDATA_POS_XYZ
         FDATA_SAFE_AXIS
         FDATA_ZAXIS
-        GEODATA_COORDINATE
         iActLinThick
         iPlaneVector
         iTheoPoint

@@ -171,6 +171,14 @@ Namespace PCDLRN
             End Get
         End Property
 
+        ' The last command of type t at or before d.
+        Friend Function LastOf(t As OBTYPE, d As CommandData) As CommandData
+            For i = Place(d) To 0 Step -1
+                If List(i).Type = t Then Return List(i)
+            Next
+            Return Nothing
+        End Function
+
         Public Function FindByUniqueID(hi As Integer, lo As Integer) As Command
             If hi <> 0 Then Return Nothing
             Return Wrap(List.Find(Function(d) d.Uid = lo))
@@ -486,7 +494,8 @@ Namespace PCDLRN
         End Function
 
         ' Data never put in a dataset follow the nominal (dataset 2): the target (27) as the host's TARG
-        ' follows THEO, the measured data (3) as a machine that measures exactly the nominal.
+        ' follows THEO, the measured data (3) as a machine that measures exactly the nominal, and the
+        ' coordinates the distance dimensions read (dataset 4).
         Private Function Kept(t As Integer, ds As Integer) As Double()
             Dim v As Double() = Nothing
             If Data.TryGetValue(Key(t, ds), v) OrElse Data.TryGetValue(Key(t, 2), v) Then Return v
@@ -564,7 +573,41 @@ Namespace PCDLRN
             End Set
         End Property
 
+        ' Until put, a location axis follows its feature's nominal (the feature of the location's start
+        ' before it: X, Y, Z of the centroid, the diameter for D, the length for PD) and a distance is
+        ' the distance between its two features' nominal centroids, along AXIS when set, else in space.
         Public Property NOMINAL As Double
+            Get
+                Return If(Nom.HasValue, Nom.Value, Follow())
+            End Get
+            Set(value As Double)
+                Nom = value
+            End Set
+        End Property
+        Private Nom As Double?
+
+        Private Function Follow() As Double
+            If D.Type = OBTYPE.CMD_DIMENSION_2DDISTANCE OrElse D.Type = OBTYPE.CMD_DIMENSION_DISTANCE Then
+                Dim a = GetReferencedFeature(1), b = GetReferencedFeature(2)
+                If a Is Nothing OrElse b Is Nothing Then Return 0
+                Dim p1 = a.FeatureCommand.Nominal(0), p2 = b.FeatureCommand.Nominal(0)
+                If AXIS <> ENUM_DIM_AXISTYPE.DIM_AXIS_NONE Then Return Math.Abs(p1(AXIS - 1) - p2(AXIS - 1))
+                Return Math.Sqrt((p1(0) - p2(0)) ^ 2 + (p1(1) - p2(1)) ^ 2 + (p1(2) - p2(2)) ^ 2)
+            End If
+            Dim s = P.LastOf(OBTYPE.DIMENSION_START_LOCATION, D)
+            Dim f = If(s Is Nothing, Nothing, P.Item(s.Text(ENUM_FIELD_TYPES.FIELD_ENT1, 1)))
+            If f Is Nothing Then Return 0
+            Select Case D.Type
+                Case OBTYPE.DIMENSION_X_LOCATION, OBTYPE.DIMENSION_Y_LOCATION, OBTYPE.DIMENSION_Z_LOCATION
+                    Return f.FeatureCommand.Nominal(0)(D.Type - OBTYPE.DIMENSION_X_LOCATION)
+                Case OBTYPE.DIMENSION_D_LOCATION
+                    Return f.FeatureCommand.TheoDiam
+                Case OBTYPE.DIMENSION_PD_LOCATION
+                    Return f.FeatureCommand.TheoLength
+            End Select
+            Return 0
+        End Function
+
         Public Property Plus As Double
         Public Property Minus As Double
         ' A machine that measures exactly the nominal.
