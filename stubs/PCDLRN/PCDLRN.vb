@@ -55,8 +55,10 @@ Namespace PCDLRN
         Public Property CurrentArm As Integer = 1
         Public ReadOnly Property ConnectedToSlave As Boolean
         Public ReadOnly Property EditWindow As New EditWindow
-        ' Diameter of the active probe tip, PROBEDATA("TDIAM"); 0 is an optical (laser) sensor.
-        Public Property TipDiameter As Double
+        ' The active probe tip is a tactile tip; its diameter is PROBEDATA("TDIAM") (0 would be an
+        ' optical (laser) sensor).
+        Friend ReadOnly Property TipID As String = "T1A0B0"
+        Public Property TipDiameter As Double = 2
 
         ' A new program has a name and a full path (a .PRG file in the temp folder) and starts with its
         ' start alignment, as the host's programs do.
@@ -367,7 +369,7 @@ Namespace PCDLRN
 
         Public ReadOnly Property ActiveTipCommand As ActiveTip
             Get
-                Return Part(Function() New ActiveTip)
+                Return Part(Function() New ActiveTip(Parent.Parent.TipID))
             End Get
         End Property
 
@@ -672,7 +674,12 @@ Namespace PCDLRN
     Public Class ActiveTip
         Private ReadOnly Shank(2) As Double
 
-        Public Property TipID As String = ""
+        ' A new tip command starts with the part program's active tip.
+        Friend Sub New(id As String)
+            TipID = id
+        End Sub
+
+        Public ReadOnly Property TipID As String
 
         Public Sub SetShankVector(i As Double, j As Double, k As Double)
             Shank(0) = i : Shank(1) = j : Shank(2) = k
