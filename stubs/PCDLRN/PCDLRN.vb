@@ -1,6 +1,6 @@
 ' Stand-in for the PC-DMIS automation interface (PCDLRN): an in-memory part program. A Command is a
 ' cursor over the program's command list; what the caller puts into a command is kept and read back.
-' There is no display, no machine and no measuring: measured values are only what was put in.
+' There is no display and no machine: measured values are what was put in, else the nominal.
 Imports System.Globalization
 Imports System.Runtime.InteropServices
 
