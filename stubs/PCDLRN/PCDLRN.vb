@@ -1,6 +1,6 @@
 ' Stand-in for the PC-DMIS automation interface (PCDLRN): an in-memory part program. A Command is a
 ' cursor over the program's command list; what the caller puts into a command is kept and read back.
-' There is no display, no machine and no measuring: measured values are only what was put in.
+' There is no display and no machine: measured values are what was put in, else the nominal.
 Imports System.Globalization
 Imports System.Runtime.InteropServices
 
@@ -50,16 +50,21 @@ Namespace PCDLRN
     Public Class PartProgram
         Implements IPartProgram
         Public ReadOnly Property Commands As Commands Implements IPartProgram.Commands
-        Public Property Name As String = ""
-        Public Property FullName As String = ""
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property FullName As String
         Public Property CurrentArm As Integer = 1
         Public ReadOnly Property ConnectedToSlave As Boolean
         Public ReadOnly Property EditWindow As New EditWindow
-        ' Diameter of the active probe tip, PROBEDATA("TDIAM"); 0 is an optical (laser) sensor.
-        Public Property TipDiameter As Double
+        ' The active probe tip is a tactile tip; its diameter is PROBEDATA("TDIAM") (0 would be an
+        ' optical (laser) sensor).
+        Friend ReadOnly Property TipID As String = "T1A0B0"
+        Public Property TipDiameter As Double = 2
 
-        ' A new program starts with its start alignment, as the host's programs do.
+        ' A new program has a name and a full path (a .PRG file in the temp folder) and starts with its
+        ' start alignment, as the host's programs do.
         Public Sub New()
+            Name = "PART1.PRG"
+            FullName = IO.Path.Combine(IO.Path.GetTempPath(), Name)
             Commands = New Commands(Me)
             Commands.Add(OBTYPE.CMD_ALIGNMENT, True).ID = "STARTUP"
         End Sub
@@ -131,8 +136,9 @@ Namespace PCDLRN
             End Get
         End Property
 
+        ' The host marks a command it adds for execution.
         Public Function Add(type As OBTYPE, autoPosition As Boolean) As Command
-            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid)}
+            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid), .Marked = True}
             Ins = Math.Min(Ins, List.Count)
             List.Insert(Ins, d)
             Ins += 1
@@ -167,6 +173,14 @@ Namespace PCDLRN
             End Get
         End Property
 
+        ' The last command of type t at or before d.
+        Friend Function LastOf(t As OBTYPE, d As CommandData) As CommandData
+            For i = Place(d) To 0 Step -1
+                If List(i).Type = t Then Return List(i)
+            Next
+            Return Nothing
+        End Function
+
         Public Function FindByUniqueID(hi As Integer, lo As Integer) As Command
             If hi <> 0 Then Return Nothing
             Return Wrap(List.Find(Function(d) d.Uid = lo))
@@ -196,8 +210,7 @@ Namespace PCDLRN
 
         Friend Function Neighbour(d As CommandData, forward As Boolean) As CommandData
             Dim i = If(forward, Place(d) + 1, If(List.Contains(d), Place(d), d.Pos) - 1)
-            If i < 0 OrElse i >= List.Count Then Throw New InvalidOperationException("No command " & If(forward, "after", "before") & " this one.")
-            Return List(i)
+            Return If(i < 0 OrElse i >= List.Count, d, List(i))
         End Function
 
         Private Function Wrap(d As CommandData) As Command
@@ -236,7 +249,8 @@ Namespace PCDLRN
             lo = D.Uid
         End Sub
 
-        ' Next and Prev move this object to the neighbouring command; past either end they throw.
+        ' Next and Prev move this object to the neighbouring command; past either end it stays where it
+        ' is, as the host's does.
         Public Sub [Next]() Implements ICommand.Next
             D = Parent.Neighbour(D, True)
         End Sub
@@ -355,7 +369,7 @@ Namespace PCDLRN
 
         Public ReadOnly Property ActiveTipCommand As ActiveTip
             Get
-                Return Part(Function() New ActiveTip)
+                Return Part(Function() New ActiveTip(Parent.Parent.TipID))
             End Get
         End Property
 
@@ -449,28 +463,56 @@ Namespace PCDLRN
         Public Property Thickness As Double
         Public Property StartAngle As Double
         Public Property Depth As Double
-        Public Property TheoDiam As Double
-        Public Property TheoLength As Double
+        ' The nominal diameter (a slot's width) and length are the data put under types 6 and 14.
+        Public ReadOnly Property TheoDiam As Double
+            Get
+                Return Nominal(6)(0)
+            End Get
+        End Property
+
+        Public ReadOnly Property TheoLength As Double
+            Get
+                Return Nominal(14)(0)
+            End Get
+        End Property
+
         Public Property AutoMoveDistance As Double
 
-        ' Data are kept by data type and dataset; coordinate system, alignment and plane are not used.
+        ' Data are kept by data type and dataset, dataset 100 as the nominal (2); coordinate system,
+        ' alignment and plane are not used.
         Public Sub PutData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) Implements IFeatCmd.PutData
-            Data(CInt(t) & "/" & CInt(ds)) = {pd.X, pd.Y, pd.Z}
+            Data(Key(t, ds)) = {pd.X, pd.Y, pd.Z}
         End Sub
 
+        Private Shared Function Key(t As Integer, ds As Integer) As String
+            Return t & "/" & If(ds = 100, 2, ds)
+        End Function
+
         Public Function GetData(pd As PointData, t As FDATA_TYPES, ds As FDATA_DATASET, cs As FDATA_COORDSYS, alignId As String, plane As ENUM_PLANE_TYPE) As Boolean Implements IFeatCmd.GetData
-            Dim v As Double() = Nothing
-            ' A target (dataset 27) never put follows the nominal (dataset 2), as the host's TARG follows THEO.
-            If Not Data.TryGetValue(CInt(t) & "/" & CInt(ds), v) AndAlso
-               Not (CInt(ds) = 27 AndAlso Data.TryGetValue(CInt(t) & "/2", v)) Then Return False
+            Dim v = Kept(t, ds)
+            If v Is Nothing Then Return False
             pd.XYZ(v(0), v(1), v(2))
             Return True
         End Function
 
+        ' Data never put in a dataset follow the nominal (dataset 2): the target (27) as the host's TARG
+        ' follows THEO, the measured data (3) as a machine that measures exactly the nominal, and the
+        ' coordinates the distance dimensions read (dataset 4).
+        Private Function Kept(t As Integer, ds As Integer) As Double()
+            Dim v As Double() = Nothing
+            If Data.TryGetValue(Key(t, ds), v) OrElse Data.TryGetValue(Key(t, 2), v) Then Return v
+            Return Nothing
+        End Function
+
+        ' The nominal data of type t; 0 when none was put.
+        Friend Function Nominal(t As Integer) As Double()
+            Return If(Kept(t, 2), {0.0, 0.0, 0.0})
+        End Function
+
         ' Reads the data put under data type a and dataset b.
         Public Sub GetPoint(a As Integer, b As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double)
-            Dim v As Double() = Nothing
-            If Data.TryGetValue(a & "/" & b, v) Then
+            Dim v = Kept(a, b)
+            If v IsNot Nothing Then
                 x = v(0) : y = v(1) : z = v(2)
             End If
         End Sub
@@ -533,10 +575,49 @@ Namespace PCDLRN
             End Set
         End Property
 
+        ' Until put, a location axis follows its feature's nominal (the feature of the location's start
+        ' before it: X, Y, Z of the centroid, the diameter for D, the length for PD) and a distance is
+        ' the distance between its two features' nominal centroids, along AXIS when set, else in space.
         Public Property NOMINAL As Double
+            Get
+                Return If(Nom.HasValue, Nom.Value, Follow())
+            End Get
+            Set(value As Double)
+                Nom = value
+            End Set
+        End Property
+        Private Nom As Double?
+
+        Private Function Follow() As Double
+            If D.Type = OBTYPE.CMD_DIMENSION_2DDISTANCE OrElse D.Type = OBTYPE.CMD_DIMENSION_DISTANCE Then
+                Dim a = GetReferencedFeature(1), b = GetReferencedFeature(2)
+                If a Is Nothing OrElse b Is Nothing Then Return 0
+                Dim p1 = a.FeatureCommand.Nominal(0), p2 = b.FeatureCommand.Nominal(0)
+                If AXIS <> ENUM_DIM_AXISTYPE.DIM_AXIS_NONE Then Return Math.Abs(p1(AXIS - 1) - p2(AXIS - 1))
+                Return Math.Sqrt((p1(0) - p2(0)) ^ 2 + (p1(1) - p2(1)) ^ 2 + (p1(2) - p2(2)) ^ 2)
+            End If
+            Dim s = P.LastOf(OBTYPE.DIMENSION_START_LOCATION, D)
+            Dim f = If(s Is Nothing, Nothing, P.Item(s.Text(ENUM_FIELD_TYPES.FIELD_ENT1, 1)))
+            If f Is Nothing Then Return 0
+            Select Case D.Type
+                Case OBTYPE.DIMENSION_X_LOCATION, OBTYPE.DIMENSION_Y_LOCATION, OBTYPE.DIMENSION_Z_LOCATION
+                    Return f.FeatureCommand.Nominal(0)(D.Type - OBTYPE.DIMENSION_X_LOCATION)
+                Case OBTYPE.DIMENSION_D_LOCATION
+                    Return f.FeatureCommand.TheoDiam
+                Case OBTYPE.DIMENSION_PD_LOCATION
+                    Return f.FeatureCommand.TheoLength
+            End Select
+            Return 0
+        End Function
+
         Public Property Plus As Double
         Public Property Minus As Double
-        Public Property Measured As Double
+        ' A machine that measures exactly the nominal.
+        Public ReadOnly Property Measured As Double
+            Get
+                Return NOMINAL
+            End Get
+        End Property
         Public Property AXIS As ENUM_DIM_AXISTYPE
         Public Property Units As UNITTYPE
         Public Property ArrowMultiplier As Double
@@ -593,7 +674,12 @@ Namespace PCDLRN
     Public Class ActiveTip
         Private ReadOnly Shank(2) As Double
 
-        Public Property TipID As String = ""
+        ' A new tip command starts with the part program's active tip.
+        Friend Sub New(id As String)
+            TipID = id
+        End Sub
+
+        Public ReadOnly Property TipID As String
 
         Public Sub SetShankVector(i As Double, j As Double, k As Double)
             Shank(0) = i : Shank(1) = j : Shank(2) = k
