@@ -647,10 +647,11 @@ Module Module_ExportIST
             Dim Measured_Line As String = Nothing
 
 
-            ' The Catch below reports an error and returns, so the next element is still written.
+            ' The Catch below reports an error and returns, so the next element is still written. An
+            ' element with no feature (K041 distances) reaches the checks below with CMD Nothing.
             Dim CMD = Module_ReadFromPPShortOrLong.GetFeature(mEl, i_Cmds.LastCommand, ENUM_READ_CASE.IST, Nothing)
 
-            Dim fkt As PCDLRN.FeatCmd = CMD.FeatureCommand
+            Dim fkt As PCDLRN.FeatCmd = CMD?.FeatureCommand
 
             With Cmds
                 ' i indexes both InLines and NummerischeDaten, so NummerischeDaten must hold at
