@@ -85,10 +85,8 @@ Namespace ViewModel
             ' refresh on every read.
             Me.CollectionView_SelectedFeatures.Filter = AddressOf IsSelectedFilter
             ' VM_ActivePartProgram and VM_RecentSOLfile only hand on the workspace's file rows, so
-            ' their notices are passed on: the workspace's for a new part program, and
-            ' LastImportedSOLFile's, raised after each import has replaced VM_RecentSOLfile.
-            AddHandler WorkspacePresenter.PropertyChanged, Sub(sender, e) If e.PropertyName = "VM_ActivePartProgram" Then OnPropertyChanged(New PropertyChangedEventArgs("VM_ActivePartProgram"))
-            AddHandler WorkspacePresenter.VM_Settings.IXVIVANMessPropertiesPresenter.PropertyChanged, Sub(sender, e) If e.PropertyName = "LastImportedSOLFile" Then OnPropertyChanged(New PropertyChangedEventArgs("VM_RecentSOLfile"))
+            ' the workspace's notices for them are passed on.
+            AddHandler WorkspacePresenter.PropertyChanged, Sub(sender, e) If e.PropertyName = "VM_ActivePartProgram" OrElse e.PropertyName = "VM_RecentSOLfile" Then OnPropertyChanged(New PropertyChangedEventArgs(e.PropertyName))
 
         End Sub
 

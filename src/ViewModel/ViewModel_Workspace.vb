@@ -611,6 +611,7 @@ Public Class ViewModel_Workspace : Implements INotifyPropertyChanged
         End Get
         Set(ByVal value As ViewModel_FileInfo)
             _VM_RecentSOLfile = value
+            OnPropertyChanged("VM_RecentSOLfile")
         End Set
     End Property
 
