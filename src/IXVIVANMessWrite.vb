@@ -457,33 +457,33 @@ Public Class IXVIVANMessWrite
             Select Case XYZW
                 Case "X"
                     If OneMessElement.ToleranzRekord.K701.OT_X IsNot Nothing Then
-                        ' Characters 3 to 8 of the tolerance field are read as hundredths.
-                        ' Example: "000050" there gives 50 × 0.01 = 0.5.
-                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_X, 3, 6)) * 0.01
+                        ' Characters 2 to 8 of the tolerance field (sign and six digits) are read
+                        ' as hundredths: "X+000050" gives 0.5. Minus is the negated lower tolerance.
+                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_X, 2, 7)) * 0.01
                     End If
                     If OneMessElement.ToleranzRekord.K702.UT_X IsNot Nothing Then
-                        routine.Minus = CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_X, 3, 6)) * 0.01
+                        routine.Minus = -CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_X, 2, 7)) * 0.01
                     End If
                 Case "Y"
                     If OneMessElement.ToleranzRekord.K701.OT_Y IsNot Nothing Then
-                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_Y, 3, 6)) * 0.01
+                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_Y, 2, 7)) * 0.01
                     End If
                     If OneMessElement.ToleranzRekord.K702.UT_Y IsNot Nothing Then
-                        routine.Minus = CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_Y, 3, 6)) * 0.01
+                        routine.Minus = -CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_Y, 2, 7)) * 0.01
                     End If
                 Case "Z"
                     If OneMessElement.ToleranzRekord.K701.OT_Z IsNot Nothing Then
-                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_Z, 3, 6)) * 0.01
+                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_Z, 2, 7)) * 0.01
                     End If
                     If OneMessElement.ToleranzRekord.K702.UT_Z IsNot Nothing Then
-                        routine.Minus = CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_Z, 3, 6)) * 0.01
+                        routine.Minus = -CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_Z, 2, 7)) * 0.01
                     End If
                 Case "W"
                     If OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS IsNot Nothing Then
-                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS, 3, 6)) * 0.01
+                        routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS, 2, 7)) * 0.01
                     End If
                     If OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS IsNot Nothing Then
-                        routine.Minus = CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS, 3, 6)) * 0.01
+                        routine.Minus = -CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS, 2, 7)) * 0.01
                     End If
                 Case "LAN"
                     ' LAN and BRE take numeric values directly and need both K705 and K706. The
@@ -498,13 +498,13 @@ Public Class IXVIVANMessWrite
                         routine.Minus = -OneMessElement.ToleranzRekord.K706.UTol_B
                     End If
                 Case "A"
-                    ' Angles read the same field positions as W but as thousandths: "000050" gives
+                    ' Angles read the same field positions as W but as thousandths: "+000050" gives
                     ' 0.05.
-                    routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS, 3, 6)) * 0.001
-                    routine.Minus = CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS, 3, 6)) * 0.001
+                    routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS, 2, 7)) * 0.001
+                    routine.Minus = -CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS, 2, 7)) * 0.001
                 Case "T"
-                    routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS, 3, 6)) * 0.01
-                    routine.Minus = CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS, 3, 6)) * 0.01
+                    routine.Plus = CDbl(Mid(OneMessElement.ToleranzRekord.K701.OT_DUR_ABF_ABS, 2, 7)) * 0.01
+                    routine.Minus = -CDbl(Mid(OneMessElement.ToleranzRekord.K702.UT_DUR_ABF_ABS, 2, 7)) * 0.01
                 Case Else
                     routine.Plus = 0.05  'Default
                     routine.Minus = 0.05  'default
