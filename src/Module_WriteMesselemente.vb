@@ -66,16 +66,6 @@ Module Module_WriteMesselemente
 
             If i_VM_Workspace.VM_PCD.PCD Is Nothing OrElse i_VM_Workspace.VM_PCD.PCD.ActivePartProgram Is Nothing Then Exit Function
 
-            ' PC-DMIS stays hidden while commands are inserted. It is shown again only in the
-            ' completion handler.
-            i_VM_Workspace.VM_PCD.PCD.Visible = False
-
-            VM_StatusBar.Hauptaktivität.Text = ""
-            With VM_StatusBar.ProgressBar
-                .Maximum = 100
-                .Value = 0
-                .Visibility = Visibility.Visible
-            End With
             ' Listed errors stop the run before the IPD file is read or anything is written.
             If i_VM_Workspace.VM_ErrorWarningMessages.VM_Errors.Count > 0 Then
                 Exit Function
@@ -87,6 +77,17 @@ Module Module_WriteMesselemente
             RetIPD = Common.ProcessIPDFile.ProcessIPDFile.IPDDefaults.ImportIPDFileAndManageAllConditions(i_VM_Workspace.VM_Features.IPDDefaults, i_IPD_Path, i_VM_Workspace.MainWindow.Title)
             ' Only NO_IPDFILE stops the run. Every other result lets the write go ahead.
             If RetIPD = Common.ProcessIPDFile.ProcessIPDFile.IPDDefaults.ENUM_IPDFILE.NO_IPDFILE Then Exit Function
+
+            ' Once both checks have passed, PC-DMIS stays hidden while commands are inserted. It
+            ' is shown again only in the completion handler.
+            i_VM_Workspace.VM_PCD.PCD.Visible = False
+
+            VM_StatusBar.Hauptaktivität.Text = ""
+            With VM_StatusBar.ProgressBar
+                .Maximum = 100
+                .Value = 0
+                .Visibility = Visibility.Visible
+            End With
             AddHandler i_AsyncWorker.ProgressChanged, AddressOf bwAsync_ProgressChanged_WriteMesselemente
             AddHandler i_AsyncWorker.RunWorkerCompleted, AddressOf bwAsync_RunWorkerCompleted_WriteMesselemente
             AddHandler i_AsyncWorker.DoWork, AddressOf bwAsync_DoWork_WriteMesselemente
