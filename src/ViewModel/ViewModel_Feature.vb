@@ -1380,7 +1380,7 @@ Namespace ViewModel
 
         ''' <summary>
         ''' Creates Localize, VM_Status and VM_FeatureInPP. It then builds SOLComments in this
-        ''' order: Region, Bereich, SNR, Modals.sBS, FMKName if present, Prozentkommentar,
+        ''' order: Region, Bereich, SNR, Modals.sBS (empty without #BS), FMKName if present, Prozentkommentar,
         ''' Slashkommentar, InLines. Write_CommentCommands writes them in this same order.
         ''' </summary>
         Private Sub Initialize_VM_From_BWMMessFeature(ByRef IXVIVANMessFeature As IXVIVANMessElement, VM_Workspace As ViewModel_Workspace)
@@ -1396,7 +1396,7 @@ Namespace ViewModel
                                                              New SOLDefintion(IXVIVANMessFeature.Region.Inline),
                                                              New SOLDefintion(IXVIVANMessFeature.Bereich.Inline),
                                                              New SOLDefintion(IXVIVANMessFeature.SNR.Inline),
-                                                             New SOLDefintion(IXVIVANMessFeature.Modals.sBS)
+                                                             New SOLDefintion(If(IXVIVANMessFeature.Modals.sBS, String.Empty))
                                                              }
 
                 If IXVIVANMessFeature.FMKName.Present Then
