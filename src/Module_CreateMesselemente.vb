@@ -228,6 +228,7 @@ Module Module_CreateMesselemente
                     i_VM_Workspace.VM_Features.UpdateFilterOnFeaturesCollection()
                 End If
                 Dim vm_Kopfdaten As New ViewModel_Kopfdaten(i_VM_Workspace.IXVIVANMessKopfdaten, i_VM_Workspace)
+                i_VM_Workspace.KopfdatenPresenter = vm_Kopfdaten
                 i_VM_Workspace._Documents.Add(vm_Kopfdaten)
 
                 i_VM_Workspace.VM_Features.IsActive = True

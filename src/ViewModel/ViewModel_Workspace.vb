@@ -532,6 +532,8 @@ Public Class ViewModel_Workspace : Implements INotifyPropertyChanged
         Set(value As GalraTix.IXVIVANMessData.IXVIVANMessKopfdaten)
             Me._IXVIVANMessKopfdaten = value
             OnPropertyChanged("IXVIVANMessKopfdaten")
+            ' The Kopfdaten pane shows the header that stands here now.
+            If Me._KopfdatenPresenter IsNot Nothing Then Me._KopfdatenPresenter.Kopfdaten = value
         End Set
     End Property
 #End Region
