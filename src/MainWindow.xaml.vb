@@ -200,6 +200,7 @@ Public Class MainWindow
                 m_VM_Workspace.VM_Features.Clear()
                 m_VM_Workspace.VM_ErrorWarningMessages.VM_Errors.Clear()
                 Create_Messelemente_FromBackgroundWorker(m_VM_Workspace)
+                m_VM_Workspace.VM_Settings.IXVIVANMessPropertiesPresenter.LastImportedSOLFile = fFile.FullName
             Else
                 ' A missing file is dropped from the recent list instead of being loaded.
                 RecentSOLFileList.RemoveFile(e.Filepath)
