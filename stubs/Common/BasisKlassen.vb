@@ -19,7 +19,9 @@ Namespace Common.BasisKlassen
         Public ReadOnly Property Listener As TextWriterTraceListener
 
         Public Sub New(ByRef listener As TextWriterTraceListener, folder As DirectoryInfo, fileFullName As String)
-            If Not folder.Exists Then folder.Create()
+            ' Asks the file system, not folder.Exists, which would keep a stale False in the
+            ' caller's DirectoryInfo; nothing happens when the folder is there.
+            Directory.CreateDirectory(folder.FullName)
             listener = New TextWriterTraceListener(fileFullName)
             Me.Listener = listener
             Trace.AutoFlush = True
