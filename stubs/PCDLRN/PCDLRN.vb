@@ -90,6 +90,7 @@ Namespace PCDLRN
         Public Pos As Integer ' index it had when removed
         Public Arm As Integer ' 1 master, 2 slave, 3 both
         Public Marked As Boolean
+        Public Owner As List(Of CommandData) ' the program's commands
         Public ReadOnly Texts As New Dictionary(Of String, String)
         Public ReadOnly Toggles As New Dictionary(Of String, Integer)
         Public ReadOnly Parts As New Dictionary(Of Type, Object)
@@ -101,6 +102,18 @@ Namespace PCDLRN
 
         Public Sub SetText(f As Integer, i As Integer, s As String)
             Texts(f & "/" & i) = s
+        End Sub
+
+        ' The host carries a changed ID into the FIELD_ENT1 references of the program's commands.
+        Public Sub SetID(value As String)
+            Dim old = ID
+            ID = If(value, "")
+            If old = "" OrElse old = ID OrElse Owner Is Nothing Then Return
+            For Each c In Owner
+                For Each k In New List(Of String)(c.Texts.Keys)
+                    If k.StartsWith(CInt(ENUM_FIELD_TYPES.FIELD_ENT1) & "/") AndAlso String.Equals(c.Texts(k), old, StringComparison.OrdinalIgnoreCase) Then c.Texts(k) = ID
+                Next
+            Next
         End Sub
     End Class
 
@@ -138,7 +151,7 @@ Namespace PCDLRN
 
         ' The host marks a command it adds for execution.
         Public Function Add(type As OBTYPE, autoPosition As Boolean) As Command
-            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid), .Marked = True}
+            Dim d As New CommandData With {.Type = type, .Uid = Threading.Interlocked.Increment(LastUid), .Marked = True, .Owner = List}
             Ins = Math.Min(Ins, List.Count)
             List.Insert(Ins, d)
             Ins += 1
@@ -240,7 +253,7 @@ Namespace PCDLRN
                 Return D.ID
             End Get
             Set(value As String)
-                D.ID = If(value, "")
+                D.SetID(value)
             End Set
         End Property
 
@@ -453,7 +466,7 @@ Namespace PCDLRN
                 Return D.ID
             End Get
             Set(value As String)
-                D.ID = If(value, "")
+                D.SetID(value)
             End Set
         End Property
 
@@ -543,7 +556,7 @@ Namespace PCDLRN
                 Return D.ID
             End Get
             Set(value As String)
-                D.ID = If(value, "")
+                D.SetID(value)
             End Set
         End Property
 
@@ -666,7 +679,7 @@ Namespace PCDLRN
                 Return D.ID
             End Get
             Set(value As String)
-                D.ID = If(value, "")
+                D.SetID(value)
             End Set
         End Property
     End Class
