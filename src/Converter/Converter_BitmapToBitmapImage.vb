@@ -13,6 +13,10 @@ Namespace Converter
 	''' </summary>
 	Public Class Converter_BitmapToBitmapImage : Implements IValueConverter
 
+		<System.Runtime.InteropServices.DllImport("gdi32.dll")>
+		Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+		End Function
+
 		Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
 
 			Dim ret As Object = Nothing
@@ -21,10 +25,15 @@ Namespace Converter
 
 				' A value that is Nothing or not a Bitmap throws here. The exception is swallowed
 				' silently and the binding gets Nothing.
-				Dim imgSource As BitmapSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(CType(value, System.Drawing.Bitmap).GetHbitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions)
-				If imgSource IsNot Nothing Then
-					ret = imgSource
-				End If
+				Dim hBitmap As IntPtr = CType(value, System.Drawing.Bitmap).GetHbitmap
+				Try
+					Dim imgSource As BitmapSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions)
+					If imgSource IsNot Nothing Then
+						ret = imgSource
+					End If
+				Finally
+					DeleteObject(hBitmap)
+				End Try
 
 			Catch ex As Exception
 			End Try
