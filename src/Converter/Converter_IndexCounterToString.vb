@@ -8,8 +8,8 @@ Namespace Converter
 		Implements IValueConverter
 
 		Public Function Convert(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
-            ' Zero and Nothing (CInt gives 0) yield an empty string. Every other number, and an
-            ' unconvertible value after its warning, returns Visibility.Collapsed itself.
+            ' Zero and Nothing (CInt gives 0) yield an empty string. Every other number yields its text;
+            ' an unconvertible value, after its warning, returns Visibility.Collapsed itself.
             Dim NewIndexAsString As Object = Visibility.Collapsed
 
             Try
@@ -17,6 +17,8 @@ Namespace Converter
 
                 If iTmp = 0 Then
                     NewIndexAsString = String.Empty
+                Else
+                    NewIndexAsString = iTmp.ToString()
                 End If
 
             Catch ex As Exception
