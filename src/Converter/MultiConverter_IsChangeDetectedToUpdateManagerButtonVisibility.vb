@@ -17,7 +17,7 @@ Public Class MultiConverter_IsChangeDetectedToUpdateManagerButtonVisibility
                 ' Visible as soon as one bound value is True. All False, or no values, leaves it
                 ' collapsed.
                 For Each bindingValue As Object In values
-                    If CType(bindingValue, Boolean) = True Then
+                    If TypeOf bindingValue Is Boolean AndAlso CType(bindingValue, Boolean) = True Then
                         convertValue = Visibility.Visible
                         Exit For
                     End If
