@@ -50,8 +50,8 @@ Imports PCDLRN
         Try
             _Uid = Uid
             Me._Feat1 = sFeat1
-            Me._Feat1 = sFeat1
-            Me._Feat1 = sFeat1
+            Me._Feat2 = sFeat2
+            Me._Feat3 = sFeat3
         Catch ex As Exception
             MessageBox.Show(ex.Message, "DistanceDimensionClass - Sub New()", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
@@ -71,8 +71,8 @@ Imports PCDLRN
             _Uid = Uid
 
             Me._Feat1 = sFeat1
-            Me._Feat1 = sFeat1
-            Me._Feat1 = sFeat1
+            Me._Feat2 = sFeat2
+            Me._Feat3 = sFeat3
             _DIMENSION_2D3D_DISTANCE = _Command.DimensionCommand
         Catch ex As Exception
             MessageBox.Show(ex.Message, "DistanceDimensionClass - Sub New()", MessageBoxButton.OK, MessageBoxImage.Error)
@@ -96,7 +96,7 @@ Imports PCDLRN
                     IsDimensionInProcess = True
 
                     With cmd.DimensionCommand
-                        CM_DistanceDimension = New DistanceDimensionClass(cmd, .Feat1, .Feat2, .Feat3)
+                        CM_DistanceDimension = New DistanceDimensionClass(cmd, sFeat1:=.Feat1, sFeat2:=.Feat2, sFeat3:=.Feat3)
                     End With
             End Select
 
