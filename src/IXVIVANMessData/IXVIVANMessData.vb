@@ -65,11 +65,11 @@ Namespace IXVIVANMessData
                 ' The sign is the second character (index 1), not the first.
                 Dim sPrefixSign As String = Value.Substring(1, 1)
 
-                ' A "-" gives the prefix L and a "+" gives R.
+                ' A "-" gives the prefix L; any other sign, such as "+" or a blank, gives R.
                 Select Case sPrefixSign
                     Case "-"
                         Ergebnis = "L"
-                    Case "+"
+                    Case Else
                         Ergebnis = "R"
                 End Select
 
@@ -174,7 +174,7 @@ Namespace IXVIVANMessData
                 Select Case sPrefixSign
                     Case "-"
                         Ergebnis = "L"
-                    Case "+"
+                    Case Else
                         Ergebnis = "R"
                 End Select
 
