@@ -304,6 +304,7 @@ Namespace IXVIVANMessData
                 ReferencedFeatures = New List(Of String)
                 ReferencedFeatures.Add(FinalName1)
                 ReferencedFeatures.Add(FinalName2)
+                Create_ReferencedFeatures = True
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "IXVIVANMessElement - Create_ReferencedFeatures()", MessageBoxButton.OK, MessageBoxImage.Warning)
             End Try
