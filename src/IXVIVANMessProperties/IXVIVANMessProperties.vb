@@ -485,13 +485,15 @@ Namespace IXVIVANMessProperties
                 Dim XmlS As New Xml.Serialization.XmlSerializer(GetType(IXVIVANMessProperties))
                 ' Overwrites any existing file. The target folder must already exist, and
                 ' GetFilename creates it.
-                bw = New IO.StreamWriter(Dateiname)
+                Dim ms As New MemoryStream()
+                bw = New IO.StreamWriter(ms)
                 XmlS.Serialize(bw, Me)
+                bw.Flush()
+                File.WriteAllBytes(Dateiname, ms.ToArray())
             Catch ex As Exception
                 Trace.WriteLine(ex.Message)
             Finally
-                ' Runs even when Serialize threw, so the handle is closed and whatever was written
-                ' up to that point stays in the file.
+                ' Runs even when Serialize threw, so the writer is closed.
                 If bw IsNot Nothing Then
                     bw.Flush()
                     bw.Close()
