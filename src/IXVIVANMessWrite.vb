@@ -164,19 +164,26 @@ Public Class IXVIVANMessWrite
                         Write_AutoFeature(PPFeature, OBTYPE.CONST_SQUARE_SLOT_LASER_4STEEL, cmd, IPDDefaults)
                     Case "K010" 'Edge point
                         Write_AutoFeature(PPFeature, OBTYPE.CONST_EDGEPOINT_LASER_2STEEL, cmd, IPDDefaults)
-                    ' In this branch K044 is written without checking that two references were
-                    ' found. K041 is not listed here, so it falls to the open-comment case.
+                    ' In this branch K044 is only written when two references were found. K041 is
+                    ' not listed here, so it falls to the open-comment case.
                     Case "K044" 'Konst mid point
-                        Write_AutoFeature(PPFeature, OBTYPE.CONST_MID_POINT, cmd, IPDDefaults)
+                        If (PPFeature.ReferencedFeatures.Count = 2) Then
+                            Write_AutoFeature(PPFeature, OBTYPE.CONST_MID_POINT, cmd, IPDDefaults)
+                        Else
+                            MessageBox.Show("Could not write CONST_MID_POINT" & vbCrLf & vbCrLf & VM_Feature.ID, "Write_FeatureCommand", MessageBoxButton.OK, MessageBoxImage.Warning)
+                            VM_Feature.HasStructureButNoFeatureCmd = True
+                        End If
                     Case Else
                         ' Codes without a feature mapping become an "open" comment. The flag set
                         ' next makes Write_DimensionCommand skip the element.
                         Write_CmdComment("Folgender Messablauf ist noch offen :" & PPFeature.InLines(0).Line, cmd)
                         VM_Feature.HasStructureButNoFeatureCmd = True
                 End Select
-                ' Runs after every case, so the point cloud ID goes into the first entity field of
-                ' whatever command cmd now points at.
-                cmd.PutText(PointCloudID, ENUM_FIELD_TYPES.FIELD_ENT1, 0)
+                ' Skipped for the open comment, so the point cloud ID goes only into the first
+                ' entity field of the new feature.
+                If Not VM_Feature.HasStructureButNoFeatureCmd Then
+                    cmd.PutText(PointCloudID, ENUM_FIELD_TYPES.FIELD_ENT1, 0)
+                End If
             Else
                 Select Case PPFeature.NummerischeDaten(0).strK
                     Case "K001" 'Surfacepoint edge
@@ -196,12 +203,13 @@ Public Class IXVIVANMessWrite
                         returnCmd = cmd
                         Return returnCmd
                     Case "K044" 'Konst mid point
-                        ' A mid point needs both references. Otherwise it is reported and cmd
-                        ' stays where it was.
+                        ' A mid point needs both references. Otherwise it is reported, cmd
+                        ' stays where it was and the flag keeps its dimensions out.
                         If (PPFeature.ReferencedFeatures.Count = 2) Then
                             Write_AutoFeature(PPFeature, OBTYPE.CONST_MID_POINT, cmd, IPDDefaults)
                         Else
                             MessageBox.Show("Could not write CONST_MID_POINT" & vbCrLf & vbCrLf & VM_Feature.ID, "Write_FeatureCommand", MessageBoxButton.OK, MessageBoxImage.Warning)
+                            VM_Feature.HasStructureButNoFeatureCmd = True
                         End If
                     Case Else
                         Write_CmdComment("Folgender Messablauf ist noch offen :" & PPFeature.InLines(0).Line, cmd)
@@ -888,15 +896,15 @@ Public Class IXVIVANMessWrite
                 Exit Function
             End If
 
-            ' Each axis flag that is set adds its own alignment command before the distance, in X,
-            ' Y, Z order.
-            If sX_axis = "X" Then
+            ' Only the requested axis adds its alignment command before the distance, when its
+            ' flag is set.
+            If sX_axis = "X" AndAlso String.Equals(sAxis, "XAXIS") Then
                 Schreibe_ActiveWorkplane(cmd, ENUM_AXIS_TYPE.AXIS_X, OneMessElement)
             End If
-            If sY_Axis = "Y" Then
+            If sY_Axis = "Y" AndAlso String.Equals(sAxis, "YAXIS") Then
                 Schreibe_ActiveWorkplane(cmd, ENUM_AXIS_TYPE.AXIS_Y, OneMessElement)
             End If
-            If sZ_Axis = "Z" Then
+            If sZ_Axis = "Z" AndAlso String.Equals(sAxis, "ZAXIS") Then
                 Schreibe_ActiveWorkplane(cmd, ENUM_AXIS_TYPE.AXIS_Z, OneMessElement)
             End If
 
