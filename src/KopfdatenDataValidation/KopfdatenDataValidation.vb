@@ -138,8 +138,8 @@ Namespace KopfdatenDataValidation
 
                 Dim iTag As System.Int32 = CInt(sMessDatum.Substring(0, 2))
 
-                ' The pattern admits days up to 39, so 32 to 39 are rejected here.
-                If iTag > 31 Then
+                ' The pattern admits days 00 to 39, so 00 and 32 to 39 are rejected here.
+                If iTag > 31 OrElse iTag = 0 Then
                     Result = New ValidationResult(False, "Dieses Feld muss mit einem gültigen Tag ausgefüllt sein")
                     Return Result
                 End If
