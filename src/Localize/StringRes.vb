@@ -82,6 +82,7 @@ Public Class StringRes
             ' compared with the VB = operator, so case sensitivity follows the project's Option
             ' Compare setting.
             If de.Key.ToString() = key Then
+                resxReader.Close()
                 Return de.Value
             End If
         Next
@@ -116,6 +117,7 @@ Public Class StringRes
         ' entries for every single lookup.
         For Each de As DictionaryEntry In resxReader
             If de.Key.ToString() = key Then
+                resxReader.Close()
                 Return de.Value.ToString
             End If
         Next
@@ -354,6 +356,7 @@ Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) &
                     w.AddResource("AusMessprogramm", "from part program")
 
                     w.AddResource("msgSchreibenDesIXVIVANMessHeaders", "Writing the IXVIVANMess Header")
+                    w.AddResource("msgSchreibenDerIXVIVANMessElemente", "Writing the IXVIVANMess features")
                     w.AddResource("msgSchreibenDerISTDatei", "Writing the IST File")
                     w.AddResource("msgSchreibenKeinIXVIVANMessElementImMessprogramm", "The active  part program doens't contain IXVIVANMess features")
                     w.AddResource("msgSchreibenAchtung", "Attention")
