@@ -27,6 +27,10 @@ Module Module_AutoMappen_Features
 
         Try
 
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then
+                Exit Function
+            End If
+
             i_AsyncWorker = New BackgroundWorker
             i_VM_Workspace = VM_Workspace
             i_VM_MainWindow = VM_Workspace.VM_MainWindow
@@ -103,6 +107,7 @@ Module Module_AutoMappen_Features
                 VM_Feature.IsMarkedForMapping = False
                 VM_Feature.IsMappedFully = False
                 VM_Feature.IsMappedByKoordinaten = False
+                VM_Feature.IsMappedByPunktnummer = False
 
                 'Selektiere mappbare Features mit Reset und Abgleich der SOL-Infos
 
@@ -124,6 +129,7 @@ Module Module_AutoMappen_Features
 
                     VM_Feature.MappenCase = GalraTix.ViewModel.ENUM_MAPPEN.MULTIPLE_POINTID
                     VM_Feature.IsMappedFully = False
+                    VM_Feature.VM_MappedFeature = Nothing
 
                     ' The threshold is inclusive: with a threshold of 0.5, a distance of exactly
                     ' 0.5 still maps.
