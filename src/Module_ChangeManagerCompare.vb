@@ -319,9 +319,9 @@ Module Module_ChangeManagerCompare
 
             For Each VM_Feature In lsFeatures
                 statusbar.Message = i_VM_Workspace.Localize.StatusBarMessages.ComparingPPvsSOLWithChangeManager & " " & VM_Feature.ID & "..."
-                ' The index is zero-based and taken from the full feature list. With four
+                ' The index is zero-based and taken from the compared list. With four
                 ' features, the reports are 0, 25, 50 and 75 percent.
-                Dim index = i_VM_Workspace.VM_Features.IndexOf(VM_Feature)
+                Dim index = lsFeatures.IndexOf(VM_Feature)
                 i_AsyncWorker.ReportProgress((index / cntMerkmale * 100), statusbar)        'in Percent
                 Compare_FeaturePPvsSOL(PP_Cmds, VM_Feature)
             Next
