@@ -47,6 +47,7 @@ Module Module_ChangeManagerUpdate
                     .Progress.Text = String.Empty
                 End With
 
+                i_VM_RemovedFeatureList = New List(Of ViewModel.ViewModel_Feature)
                 i_AsyncWorker.RunWorkerAsync(VM_Workspace)
             End If
 
@@ -117,6 +118,7 @@ Module Module_ChangeManagerUpdate
 
             For Each tmpItem As ViewModel.ViewModel_Feature In LocVM_ChangeFeature
                 LocCounter += 1
+                LocStatusBarInfo = New ClsStatusBarInfo With {.PGBMaximum = LocVM_ChangeFeature.Count}
                 LocStatusBarInfo.Message = i_VM_Workspace.Localize.StatusBarMessages.UpdatingPPWithChangeManager & " " & tmpItem.ID & "..."
                 i_AsyncWorker.ReportProgress(LocCounter, LocStatusBarInfo)
 
@@ -128,7 +130,7 @@ Module Module_ChangeManagerUpdate
                     ' set back to 1 only on the update path, and only when it was 1 before. After
                     ' a removal or a switch update it stays at 2.
                     isCheckBoxGroup = LocCmdGroup.GetToggleValue(CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
-                    LocCmdGroup.SetToggleString(2, CType(136, PCDLRN.ENUM_FIELD_TYPES), 0)
+                    LocCmdGroup.SetToggleString(2, CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
                 End If
                 If tmpItem.HasStructureButNoFeatureCmd Then
                     'Update / Verify PP-Commands (Switch-Design)
@@ -164,7 +166,7 @@ Module Module_ChangeManagerUpdate
                         Else
                             'Kommando ist in PP und in SOL
                             tmpItem.Update_Feature(curCmds)
-                            If LocCmdGroup IsNot Nothing AndAlso isCheckBoxGroup = 1 Then LocCmdGroup.SetToggleString(1, CType(136, PCDLRN.ENUM_FIELD_TYPES), 0)
+                            If LocCmdGroup IsNot Nothing AndAlso isCheckBoxGroup = 1 Then LocCmdGroup.SetToggleString(1, CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
                         End If
                     End If
                 End If
