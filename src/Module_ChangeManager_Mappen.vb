@@ -17,6 +17,7 @@ Module Module_ChangeManager_Mappen
         ChangeManagerMappen_FromBackgroundWorker = Nothing
 
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New BackgroundWorker
             i_VM_Workspace = VM_Workspace
             i_VM_MainWindow = VM_Workspace.VM_MainWindow
