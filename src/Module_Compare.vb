@@ -61,6 +61,7 @@ Module Module_Compare
         Dim oResult As IXVIVANMessData.IXVIVANMessElements = Nothing
         Try
 
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Return oResult
             i_AsyncWorker = New BackgroundWorker
             i_VM_Workspace = VM_Workspace
             i_VM_Settings = VM_Workspace.VM_Settings
@@ -137,9 +138,8 @@ Module Module_Compare
                     Exit Sub   ' Wenn in PP aber nicht im SOL, dann kann auch nichts verändert sein, und wenn nicht in PP vorhanden, muß es erst einmal neu angelegt werden
                 End If
 
-                ' Without numeric data there is nothing to compare against. An empty but non-null
-                ' list passes this check.
-                If VM_Feature.IXVIVANMessFeature.NummerischeDaten Is Nothing Then Exit Sub
+                ' Without numeric data, or with an empty list, there is nothing to compare against.
+                If VM_Feature.IXVIVANMessFeature.NummerischeDaten Is Nothing OrElse VM_Feature.IXVIVANMessFeature.NummerischeDaten.Count = 0 Then Exit Sub
 
                 ' Prüfungen auf Meldung neues Merkmal
                 Dim dblDifferenz As Double
@@ -237,8 +237,8 @@ Module Module_Compare
                     End If
                 End If
 
-                ' Item(0) is read here outside the Count check, so an empty list raises here and
-                ' the run ends in the catch. K044 records skip the K112 direction check.
+                ' Item(0) is read here outside the Count check; an empty list has already exited
+                ' above. K044 records skip the K112 direction check.
                 If VM_Feature.IXVIVANMessFeature.NummerischeDaten(0).strK <> "K044" Then
                     If VM_Feature.IXVIVANMessFeature.FolgeRekord.K112.Exist = True Then
                         ' i-Komponente des richtungsvektors der Fläche im S-KS
@@ -543,6 +543,8 @@ Module Module_Compare
             ' Exceptions are caught here, so e.Error in the completion handler stays Nothing for
             ' them.
             MessageBox.Show(ex.Message, "bwAsync_DoWork_ChangeManagerCompare", MessageBoxButton.OK, MessageBoxImage.Warning)
+            ' The run is reported as cancelled so the completion handler skips the success path.
+            e.Cancel = True
 
         End Try
 
