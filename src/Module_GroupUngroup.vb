@@ -972,7 +972,10 @@ Module Module_GroupUngroup
 
                 Dim f_GroupEndAt_PrevGroup As New UID
                 Dim f_IndexOfGroupToWrite As Integer = i_GroupsToWrite.IndexOf(GrpToWr)
-                i_AsyncWorker.ReportProgress(f_IndexOfGroupToWrite, GrpToWr.GroupID)
+                Dim f_ActivityInfo As New ClsStatusBarInfo()
+                f_ActivityInfo.PGBMaximum = i_GroupsToWrite.Count
+                f_ActivityInfo.Message = GrpToWr.GroupID
+                i_AsyncWorker.ReportProgress(f_IndexOfGroupToWrite, f_ActivityInfo)
                 If f_IndexOfGroupToWrite > 0 Then
                     '   Set the Stop ID to the appropriate Command below the GroupStart
                     '   This should be the first Measure command following the last command of the previous group
