@@ -36,6 +36,7 @@ Module Module_PublicMethods
                 ' label rather than after it.
                 cmd.Prev()
                 Cmds.InsertionPointAfter(cmd)
+                gefunden = True
             Else
                 ' dadurch können auch Dateine bearbeitet werden, die von anderen geschrieben wurden
                 cmd = Cmds.LastCommand
