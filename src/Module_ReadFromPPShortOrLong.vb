@@ -427,7 +427,7 @@ OneDone:
             ' it.
             Do While (String.Equals(cmd.ID, Label_EK.ID) = False)
 
-                cmd.Next()
+                If cmd.Next() = False Then Exit Do
 
                 If cmd.IsDimension = True Then
 

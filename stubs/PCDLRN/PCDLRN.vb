@@ -22,7 +22,7 @@ Namespace PCDLRN
         Property ID As String
         ReadOnly Property IsComment As Boolean
         ReadOnly Property CommentCommand As Comment
-        Sub [Next]()
+        Function [Next]() As Boolean
         Sub ReDraw()
         Function GetToggleValue(f As ENUM_FIELD_TYPES, Optional i As Integer = 0) As Integer
         Sub SetToggleString(v As Integer, f As ENUM_FIELD_TYPES, Optional i As Integer = 0)
@@ -263,10 +263,12 @@ Namespace PCDLRN
         End Sub
 
         ' Next and Prev move this object to the neighbouring command; past either end it stays where it
-        ' is, as the host's does.
-        Public Sub [Next]() Implements ICommand.Next
+        ' is, as the host's does, and Next answers False.
+        Public Function [Next]() As Boolean Implements ICommand.Next
+            Dim old = D
             D = Parent.Neighbour(D, True)
-        End Sub
+            Return D IsNot old
+        End Function
 
         Public Sub Prev()
             D = Parent.Neighbour(D, False)
