@@ -41,10 +41,11 @@ Public Class RichTextBoxStyles
     ''' </summary>
     Public Sub XMLSerialize(ByVal Dateiname As String)
         Dim aSerialzer As XmlSerializer = New XmlSerializer(GetType(RichTextBoxStyles))
-        Dim aStreamWriter As StreamWriter = New StreamWriter(Dateiname)
-        aSerialzer.Serialize(aStreamWriter, Me)
-        aStreamWriter.Flush()
-        aStreamWriter.Close()
+        Using aStreamWriter As StreamWriter = New StreamWriter(Dateiname)
+            aSerialzer.Serialize(aStreamWriter, Me)
+            aStreamWriter.Flush()
+            aStreamWriter.Close()
+        End Using
     End Sub
 
     ''' <summary>
@@ -52,8 +53,9 @@ Public Class RichTextBoxStyles
     ''' </summary>
     Public Shared Function XmlDeserialize(ByVal Dateiname As String) As RichTextBoxStyles
         Dim aSerialzer As XmlSerializer = New XmlSerializer(GetType(RichTextBoxStyles))
-        Dim aStreamReader As StreamReader = New StreamReader(Dateiname)
-        XmlDeserialize = DirectCast(aSerialzer.Deserialize(aStreamReader), RichTextBoxStyles)
+        Using aStreamReader As StreamReader = New StreamReader(Dateiname)
+            XmlDeserialize = DirectCast(aSerialzer.Deserialize(aStreamReader), RichTextBoxStyles)
+        End Using
     End Function
 
     ''' <summary>
@@ -326,10 +328,13 @@ Public Class RichTextBoxStyle
         End Sub
 
         ''' <summary>
-        ''' Each converter needs a name it recognises, so Style, Weight and Stretch must all be set
-        ''' before calling this.
+        ''' Returns Nothing when Style, Weight and Stretch are all Nothing. Otherwise each converter
+        ''' needs a name it recognises, so Style, Weight and Stretch must all be set.
         ''' </summary>
         Public Function ToFamilyTypeface() As FamilyTypeface
+            If Style Is Nothing AndAlso Weight Is Nothing AndAlso Stretch Is Nothing Then
+                Return Nothing
+            End If
             Dim tf As New FamilyTypeface()
             Dim fsc As New FontStyleConverter
             tf.Style = CType(fsc.ConvertFromString(Style), FontStyle)
