@@ -62,6 +62,8 @@ Private Sub PropertyGrid_Loaded(ByVal sender As System.Object, ByVal e As System
             'jedes Expander-Item
             Dim ExpanderItem = GetChildOfType(Of Expander)(GI)
             If ExpanderItem IsNot Nothing Then
+                RemoveHandler ExpanderItem.Collapsed, CategoryRoutedEventHandler
+                RemoveHandler ExpanderItem.Expanded, CategoryRoutedEventHandler
                 AddHandler ExpanderItem.Collapsed, CategoryRoutedEventHandler
                 AddHandler ExpanderItem.Expanded, CategoryRoutedEventHandler
                 ExpanderItems.Add(ExpanderItem)
