@@ -85,9 +85,9 @@ Public Class DispatcherTimerView
 
     Public Property Interval_DispatcherTimerPP() As Integer
         Get
-            ' Returns only the seconds component (0 to 59) and drops the 10 ms, so an interval set
-            ' with 75 reads back as 15.
-            Return VM_Workspace.DispatcherTimer_PP.Interval.Seconds
+            ' Returns the whole seconds of the interval and drops the 10 ms, so an interval set
+            ' with 75 reads back as 75.
+            Return CInt(Math.Truncate(VM_Workspace.DispatcherTimer_PP.Interval.TotalSeconds))
         End Get
         Set(ByVal Value As Integer)
             ' Arguments are days, hours, minutes, seconds, milliseconds, so Value 5 gives 5.010 s
