@@ -25,7 +25,8 @@ Namespace ViewModel
             End Get
         End Property
 
-        Private _Workspace As New ViewModel_AvalonWorkspace
+        Private _Workspace As ViewModel_AvalonWorkspace
+        Private _AvalonTheme As ENUM_AVALONTHEME
         Private DI As IO.DirectoryInfo
         Private FIAvalonWS As IO.FileInfo
 
@@ -40,11 +41,11 @@ Namespace ViewModel
         ''' </summary>
         Public Property AvalonTheme As ENUM_AVALONTHEME
             Get
-                Return _Workspace.AvalonTheme
+                Return _AvalonTheme
             End Get
             Set(value As ENUM_AVALONTHEME)
-                _Workspace.AvalonTheme = value
-                _Workspace.XMLSerialize(FIAvalonWS.FullName)
+                _AvalonTheme = value
+                XMLSerialize(FIAvalonWS.FullName)
                 OnPropertyChanged("AvalonTheme")
 
             End Set
@@ -97,10 +98,13 @@ Namespace ViewModel
                     Return
                 ElseIf res = MessageBoxResult.Yes Then
                     Save(fileToClose)
+                    If fileToClose.IsDirty Then
+                        Return
+                    End If
                 End If
             End If
 
-            ' This runs even when Save returned early because its dialog was dismissed.
+            ' This is skipped when Save returned early because its dialog was dismissed.
             _files.Remove(fileToClose)
         End Sub
 
@@ -123,7 +127,7 @@ Namespace ViewModel
             ' mark.
             System.IO.File.WriteAllText(fileToSave.FilePath, fileToSave.TextContent)
             'Markiere den Textinhalt von einem Editor als nicht verändert.
-            ActiveDocument.IsDirty = False
+            fileToSave.IsDirty = False
 
         End Sub
 
@@ -218,7 +222,11 @@ Namespace ViewModel
             Dim Controller As New Xml.Serialization.XmlSerializer(GetType(ViewModel_AvalonWorkspace))
             Dim objFiles As IO.StreamReader = Nothing
             objFiles = New IO.StreamReader(Dateiname)
-            XmlDeserialize = Controller.Deserialize(objFiles)
+            Try
+                XmlDeserialize = Controller.Deserialize(objFiles)
+            Finally
+                objFiles.Close()
+            End Try
 
         End Function
 
