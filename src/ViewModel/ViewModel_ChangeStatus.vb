@@ -941,6 +941,7 @@ Namespace ViewModel
                     SOLDefLine.IsChangeOn_SOLDefinitionLine_Reason = String.Empty
                 Next
 
+                Success = True
             Catch ex As Exception
                 ' A caught exception stops the reset midway. Steps done before it stay done, and
                 ' the user sees a warning instead of the exception reaching the caller, including
