@@ -65,14 +65,18 @@ Public Class ViewModel_DimensionClass : Implements IViewModel_Dimension, INotify
 
 
     ''' <summary>
-    ''' Each call builds a new BackgroundWorker with its handlers and passes DimensionCommand as the
-    ''' argument. DoWork therefore works on the command that is current at the moment of the click.
+    ''' Each call, unless an earlier run is still busy, builds a new BackgroundWorker with its
+    ''' handlers and passes DimensionCommand as the argument. DoWork therefore works on the command
+    ''' that is current at the moment of the click.
     ''' </summary>
     Private Sub OnClickExecute_ChangeManagerVerify()
 
         Try
             Trace.Write("OnClickExecute_ChangeManagerVerify")
             Dim aString As String = ID
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then
+                Exit Sub
+            End If
             i_AsyncWorker = New BackgroundWorker
 
             AddHandler i_AsyncWorker.ProgressChanged, AddressOf bwAsync_ProgressChanged_F9
