@@ -196,7 +196,7 @@ Public Class ViewModel_DistanceDimensionClass : Inherits ViewModel_DimensionClas
                             Case ENUM_WORKPLANE.YPLUS, ENUM_WORKPLANE.YMINUS
                                 Nominal = System.Math.Abs(p1.Z - p2.Z)
                             Case ENUM_WORKPLANE.ZPLUS, ENUM_WORKPLANE.ZMINUS
-                                Nominal = System.Math.Abs(p1.Z - p2.Z)
+                                Nominal = System.Math.Abs(p1.X - p2.X)
                         End Select
                     End If
                 ElseIf aFEAT_CmdText = "YAXIS" Then
