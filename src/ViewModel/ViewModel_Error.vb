@@ -46,16 +46,24 @@ Namespace ViewModel
         Public Overridable ReadOnly Property Image As Windows.Media.Imaging.BitmapSource
             Get
 
-                Dim bmp As Windows.Media.Imaging.BitmapSource =
-            Imaging.CreateBitmapSourceFromHBitmap(My.Resources.ErrorImage.GetHbitmap,
+                Dim hBmp As IntPtr = My.Resources.ErrorImage.GetHbitmap
+                Dim bmp As Windows.Media.Imaging.BitmapSource
+                Try
+                    bmp =
+            Imaging.CreateBitmapSourceFromHBitmap(hBmp,
             IntPtr.Zero, Windows.Int32Rect.Empty,
             Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+                Finally
+                    DeleteObject(hBmp)
+                End Try
                 ' Freezing makes the bitmap read-only, so it can be used on threads other than the
                 ' one that created it.
                 bmp.Freeze()
                 Return bmp
             End Get
         End Property
+
+        Private Declare Function DeleteObject Lib "gdi32.dll" (hObject As IntPtr) As Boolean
 
         Public ReadOnly Property VM_Feature As ViewModel_Feature
             Get
@@ -165,6 +173,7 @@ Namespace ViewModel
             End Get
             Set(value As ENUM_STATUS)
                 _Status = value
+                OnPropertyChanged("Status")
             End Set
         End Property
 
