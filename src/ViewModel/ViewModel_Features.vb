@@ -561,16 +561,10 @@ Namespace ViewModel
                         Sub(a)
 
 
-                            ' This iterates the main view in its current sort order. Features
-                            ' already present in the part program are actively unmarked, so the
-                            ' result equals Command_MarkAdditionCandidates rather than marking
-                            ' every row.
+                            ' This iterates the main view in its current sort order. Every row
+                            ' is marked, including features already present in the part program.
                             For Each _Feature As ViewModel_Feature In CollectionView_Features
-                                If _Feature.IsAlreadyPresentInPP = False Then
-                                    _Feature.IsMarkedToWrite = True
-                                Else
-                                    _Feature.IsMarkedToWrite = False
-                                End If
+                                _Feature.IsMarkedToWrite = True
                             Next
                         End Sub,
                         Function(c) True)
@@ -1143,6 +1137,8 @@ Namespace ViewModel
                     End If
                 Next
 
+                Remove_DeletionCandidates = True
+
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "ViewModel_Features - Remove_DeletionCandidates()", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End Try
@@ -1310,16 +1306,17 @@ Namespace ViewModel
 
         ''' <summary>
         ''' The Shadows event hides the base collection's PropertyChanged and implements no
-        ''' interface. On_PropertyChanged raises only this event, so its notices (IPDDefaults,
-        ''' PPFeaturesCnt and the IAvalonPane properties) reach only handlers attached through
-        ''' ViewModel_Features itself. Handlers attached through the base type, or through an
-        ''' interface the base implements, do not see them. Me.OnPropertyChanged, which the other
-        ''' properties use, raises the base collection's notice instead.
+        ''' interface. On_PropertyChanged raises this event and also the base collection's notice,
+        ''' so its notices (IPDDefaults, PPFeaturesCnt and the IAvalonPane properties) reach
+        ''' handlers attached through ViewModel_Features itself as well as handlers attached
+        ''' through the base type or an interface the base implements. Me.OnPropertyChanged, which
+        ''' the other properties use, raises only the base collection's notice.
         ''' </summary>
         Public Shadows Event PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
 
         Protected Sub On_PropertyChanged(ByVal propertyName As String)
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
+            MyBase.OnPropertyChanged(New PropertyChangedEventArgs(propertyName))
         End Sub
 
 #End Region
@@ -1393,7 +1390,7 @@ Namespace ViewModel
             End Get
             Set(value As Boolean)
                 Me._IsVisible = value
-                Me.On_PropertyChanged("Visibility")
+                Me.On_PropertyChanged("IsVisible")
             End Set
         End Property
         Protected _IsVisible As Boolean
