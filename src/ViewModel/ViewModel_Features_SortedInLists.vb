@@ -443,6 +443,8 @@ Public Class ViewModel_Features_SortedInLists
                 Me.Remove(tmpFeature)
             Next
 
+            Result = True
+
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ViewModel_Features - Remove_DeletionCandidates()", MessageBoxButton.OK, MessageBoxImage.Exclamation)
         End Try
