@@ -3,6 +3,7 @@ Option Explicit On
 
 Imports System.Windows
 Imports System.Windows.Interop
+Imports System.Runtime.InteropServices
 Imports Common.MTObservableCollection
 
 Namespace ViewModel
@@ -41,18 +42,29 @@ Namespace ViewModel
             MyBase.New(ID, Line, Status, Description, Type, File, VM_Feature)
         End Sub
 
+        <DllImport("gdi32.dll")>
+        Private Shared Function DeleteObject(hObject As IntPtr) As <MarshalAs(UnmanagedType.Bool)> Boolean
+        End Function
+
         ''' <summary>
         ''' Built the same way as the error icon; only the resource differs.
         ''' </summary>
         Public Overrides ReadOnly Property Image As Windows.Media.Imaging.BitmapSource
             Get
 
-                Dim bmp As Windows.Media.Imaging.BitmapSource =
-            Imaging.CreateBitmapSourceFromHBitmap(My.Resources.WarningImage.GetHbitmap,
+                Using oBitmap As System.Drawing.Bitmap = My.Resources.WarningImage
+                    Dim hBitmap As IntPtr = oBitmap.GetHbitmap
+                    Try
+                        Dim bmp As Windows.Media.Imaging.BitmapSource =
+            Imaging.CreateBitmapSourceFromHBitmap(hBitmap,
             IntPtr.Zero, Windows.Int32Rect.Empty,
             Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
-                bmp.Freeze()
-                Return bmp
+                        bmp.Freeze()
+                        Return bmp
+                    Finally
+                        DeleteObject(hBitmap)
+                    End Try
+                End Using
             End Get
         End Property
 
