@@ -38,17 +38,21 @@ Partial Public Class Window_CommandLine
             ' Splitting the string
             Dim strLine() As String = command.Split(""""c)
             Dim Zeile As Integer = 0
-            For Each item As String In strLine
-                item = item.Trim(" "c)
-                If Not String.IsNullOrEmpty(item) Then
-                    ' Zeile counts the non-empty segments. The first one is the executable path
-                    ' and is skipped.
-                    If Zeile > 0 Then
-                        ' Lower-casing makes the flag matches case-insensitive.
-                        _commandLineParams.Add(item.ToLower)
+            For n As Integer = 0 To strLine.Length - 1
+                ' Segments at even positions lie outside quotes and hold space-separated tokens.
+                Dim parts() As String = If(n Mod 2 = 0, strLine(n).Split(" "c), New String() {strLine(n)})
+                For Each item As String In parts
+                    item = item.Trim(" "c)
+                    If Not String.IsNullOrEmpty(item) Then
+                        ' Zeile counts the non-empty tokens. The first one is the executable path
+                        ' and is skipped.
+                        If Zeile > 0 Then
+                            ' Lower-casing makes the flag matches case-insensitive.
+                            _commandLineParams.Add(item.ToLower)
+                        End If
+                        Zeile += 1
                     End If
-                    Zeile += 1
-                End If
+                Next
             Next
         Catch ex As Exception
             MessageBox.Show(ex.Message, NameOf(GetCommandLineArgs), MessageBoxButton.OK)
