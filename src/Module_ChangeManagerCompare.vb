@@ -52,6 +52,7 @@ Module Module_ChangeManagerCompare
     Public Function ChangeManager_CompareFromBackgroundWorker(ByRef VM_Workspace As ViewModel_Workspace, Optional IsVerifyMarkedFeaturesOnlySelected As Boolean = False) As IXVIVANMessData.IXVIVANMessElements
 
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New BackgroundWorker()
             i_VM_Workspace = VM_Workspace                             'die i_VM_Feature kann sich ändern
             i_VM_Settings = VM_Workspace.VM_Settings

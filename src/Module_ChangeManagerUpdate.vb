@@ -12,6 +12,7 @@ Module Module_ChangeManagerUpdate
 
     Public Function ChangeManagerUpdate_FromBackgroundWorker(ByRef LocMainWindow As MainWindow, ByRef VM_Workspace As ViewModel.ViewModel_Workspace) As GalraTix.IXVIVANMessData.IXVIVANMessElements
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New System.ComponentModel.BackgroundWorker
 
             i_VM_Workspace = VM_Workspace

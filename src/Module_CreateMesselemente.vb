@@ -53,6 +53,7 @@ Module Module_CreateMesselemente
         Dim retVal As IXVIVANMessElements = Nothing
         Try
             '-- Initialize the variables
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New BackgroundWorker
             i_MainWindow = VM_Workspace.MainWindow
             i_VM_Workspace = VM_Workspace

@@ -61,6 +61,7 @@ Module Module_ExportIST
 
             'The BackgroundWorker runs the scan of the DMIS file.
             'Then, the loop running over each hit is run in the main thread allowing the user to interact with the UI
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New System.ComponentModel.BackgroundWorker
 
             i_MainWindow = VM_Workspace.MainWindow
@@ -350,6 +351,7 @@ Module Module_ExportIST
             i_Errors.Clear()
             'The BackgroundWorker runs the scan of the DMIS file.
             'Then, the loop running over each hit is run in the main thread allowing the user to interact with the UI
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New System.ComponentModel.BackgroundWorker
             i_HeaderWindow = VM_Workspace.HeaderDialog
             i_VM_Workspace = VM_Workspace

@@ -54,6 +54,7 @@ Module Module_GroupUngroup
         Try
             '   https://msdn.microsoft.com/de-de/library/cc221403(v=vs.95).aspx
 
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
             i_AsyncWorker = New BackgroundWorker()
             i_VM_Workspace = VM_Workspace
             i_MainWindow = VM_Workspace.MainWindow
@@ -108,6 +109,7 @@ Module Module_GroupUngroup
     Public Sub FindCommandsToGroup_FromBackGroundWorker(ByRef VM_Workspace As ViewModel.ViewModel_Workspace)
         '   https://msdn.microsoft.com/de-de/library/cc221403(v=vs.95).aspx
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
             i_AsyncWorker = New BackgroundWorker()
             i_VM_Workspace = VM_Workspace
             i_MainWindow = VM_Workspace.MainWindow
@@ -167,6 +169,7 @@ Module Module_GroupUngroup
     Public Sub DeleteGroups_FromBackGroundWorker(ByRef VM_Workspace As ViewModel.ViewModel_Workspace)
         Try
             '   https://msdn.microsoft.com/de-de/library/cc221403(v=vs.95).aspx
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
             i_AsyncWorker = New BackgroundWorker()
             i_VM_Workspace = VM_Workspace
             i_MainWindow = VM_Workspace.MainWindow
@@ -214,6 +217,7 @@ Module Module_GroupUngroup
     Public Sub ExpandGroups_FromBackGroundWorker(ByRef VM_Workspace As ViewModel.ViewModel_Workspace)
         '   https://msdn.microsoft.com/de-de/library/cc221403(v=vs.95).aspx
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
             i_AsyncWorker = New BackgroundWorker()
             i_VM_Workspace = VM_Workspace
             i_MainWindow = VM_Workspace.MainWindow
@@ -272,6 +276,7 @@ Module Module_GroupUngroup
     Public Sub CollapseGroups_FromBackGroundWorker(ByRef VM_Workspace As ViewModel.ViewModel_Workspace)
         '   https://msdn.microsoft.com/de-de/library/cc221403(v=vs.95).aspx
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
             i_AsyncWorker = New BackgroundWorker()
             i_VM_Workspace = VM_Workspace
             i_MainWindow = VM_Workspace.MainWindow

@@ -40,6 +40,7 @@ Module Module_VerifyAll
         Try
             ' A worker passed in by the caller is reused. Otherwise a new one is created for this
             ' run.
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             If LocAsyncWorker Is Nothing Then
                 i_AsyncWorker = New BackgroundWorker
             Else

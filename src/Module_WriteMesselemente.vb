@@ -61,6 +61,7 @@ Module Module_WriteMesselemente
     Public Function Write_Messelemente_FromBackgroundWorker(ByRef LocMainWindow As MainWindow, ByRef VM_Workspace As ViewModel_Workspace) As Boolean
         Write_Messelemente_FromBackgroundWorker = False
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Function
             i_AsyncWorker = New BackgroundWorker
             i_VM_Workspace = VM_Workspace
 

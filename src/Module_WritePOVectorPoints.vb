@@ -62,6 +62,7 @@ Module Module_WritePOVectorPoints
     ''' </summary>
     Public Sub Write_ThePOFeatures_FromBackgroundWorker(ByRef VM_Workspace As ViewModel_Workspace)
         Try
+            If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
             i_AsyncWorker = New BackgroundWorker()
 
             ' VM_Features, VM_Settings, VM_StatusBar and Localize all read through i_VM_Workspace,

@@ -356,6 +356,7 @@ Namespace ViewModel
                                                    Dim FIRSTCMD As PCDLRN.Command = CMDs.Item(ID)
                                                    If cmd Is Nothing And String.IsNullOrEmpty(ID_PP) = False Then cmd = CMDs.Item("BMWMESS_" & ID_PP & "_SK")
 
+                                                   If i_AsyncWorker IsNot Nothing AndAlso i_AsyncWorker.IsBusy Then Exit Sub
                                                    i_AsyncWorker = New BackgroundWorker
 
                                                    AddHandler i_AsyncWorker.ProgressChanged, AddressOf BwAsync_ProgressChanged_F9
