@@ -126,10 +126,10 @@ Namespace PCDLRN
         FDATA_CENTROID = 0
         GEODATA_COORDINATE = 0 ' the distance dimensions read their features' centroids under this name
         FDATA_DIR_1 = 1
-        ' J5 puts a circle's diameter (W) or a slot's width under FDATA_DEPTH and a slot's length under
-        ' FDATA_POS_1; they are the diameter (6) and length (14) that J10 puts and TheoDiam/TheoLength
-        ' read, and that the IST export reads under FDATA_X_POSITION (W, K102's Y) and FDATA_BESTFIT_DIA
-        ' (K102's X).
+        ' Writing the elements puts a circle's diameter (W) or a slot's width under FDATA_DEPTH and a
+        ' slot's length under FDATA_POS_1; they are the diameter (6) and length (14) that the update
+        ' puts and TheoDiam/TheoLength read, and that the IST export reads under FDATA_X_POSITION (W,
+        ' K102's Y) and FDATA_BESTFIT_DIA (K102's X).
         FDATA_DEPTH = 6
         FDATA_X_POSITION = 6
         FDATA_POS_1 = 14

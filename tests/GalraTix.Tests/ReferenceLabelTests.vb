@@ -1,7 +1,7 @@
 ''' <summary>
 ''' A K044/K041 element names its two reference points by the K131/K132 Y field: sign and six
-''' digits. J5 finds the referenced features by the label built from it (L or R and four digits),
-''' so a blank sign, as for any positive number, must give R as "+" does.
+''' digits. Writing the element finds the referenced features by the label built from it (L or R
+''' and four digits), so a blank sign, as for any positive number, must give R as "+" does.
 ''' </summary>
 Public Class ReferenceLabelTests
 

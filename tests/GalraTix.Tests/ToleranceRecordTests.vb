@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The K701/K702 tolerance fields come from the SOL line as axis letter, sign and six digits in
-''' hundredths ("X-000050"). J5 writes them as Plus/Minus, J9 compares Minus against the signed
-''' lower tolerance and J10 writes Minus = -UTol, so the records must keep scale and sign.
+''' hundredths ("X-000050"). Writing the elements puts them as Plus/Minus, the change comparison
+''' compares Minus against the signed lower tolerance and the update writes Minus = -UTol, so the
+''' records must keep scale and sign.
 ''' </summary>
 Public Class ToleranceRecordTests
 
