@@ -59,13 +59,13 @@ Public Class RichTextBoxStyles
     End Function
 
     ''' <summary>
-    ''' Despite the name this reads JSON. Options must match BinarySerialize: IncludeFields lets the
-    ''' public fields of StructFamilyTypeface round-trip. Returns Nothing when the file is missing
-    ''' or reading fails; failures are shown in a message box.
+    ''' Options must match JsonSerialize: IncludeFields lets the public fields of
+    ''' StructFamilyTypeface round-trip. Returns Nothing when the file is missing or reading fails;
+    ''' failures are shown in a message box.
     ''' </summary>
-    Public Shared Function BinaryDeserialize(ByVal Dateiname As String) As RichTextBoxStyles
+    Public Shared Function JsonDeserialize(ByVal Dateiname As String) As RichTextBoxStyles
 
-        BinaryDeserialize = Nothing
+        JsonDeserialize = Nothing
         If File.Exists(Dateiname) Then
             Try
                 Dim jsonString As String = File.ReadAllText(Dateiname)
@@ -86,7 +86,7 @@ Public Class RichTextBoxStyles
 
     End Function
 
-    Public Sub BinarySerialize(ByVal Dateiname As String)
+    Public Sub JsonSerialize(ByVal Dateiname As String)
 
         ' Errors are only shown in a message box, so the caller cannot tell whether the file was
         ' written.
