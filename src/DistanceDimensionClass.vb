@@ -90,7 +90,7 @@ Imports PCDLRN
             Select Case cmd.Type
                 ' Only these two command type codes are handled. Every other type falls through
                 ' without any effect.
-                Case CType(1106, PCDLRN.OBTYPE), CType(1107, PCDLRN.OBTYPE)
+                Case PCDLRN.OBTYPE.CMD_DIMENSION_2DDISTANCE, PCDLRN.OBTYPE.CMD_DIMENSION_DISTANCE
                     ' The flag is set before the dimension object is read, so it stays True even
                     ' if reading it throws.
                     IsDimensionInProcess = True

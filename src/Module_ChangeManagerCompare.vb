@@ -261,7 +261,7 @@ Module Module_ChangeManagerCompare
                     DistanceDimensionClass.Process_DimensionCommand(cmd, i_DistanceDimension, DimensionAdded)
 
                     Select Case cmd.Type
-                        Case 1000
+                        Case PCDLRN.OBTYPE.DIMENSION_START_LOCATION
                             If VerifyIf.IsValidIXVIVANMessID(DimCmd.Feat1) = False Then
                                 Continue For
                             End If
@@ -275,7 +275,7 @@ Module Module_ChangeManagerCompare
                             Dim VM_LocDimClass = New ViewModel_LocationDimensionClass(i_LocationDimension, VM_Feature.VM_FeatureInPP)
                             VM_Feature.VM_FeatureInPP.VM_Dimensions.Add(VM_LocDimClass)
 
-                        Case 1106, 1107
+                        Case PCDLRN.OBTYPE.CMD_DIMENSION_2DDISTANCE, PCDLRN.OBTYPE.CMD_DIMENSION_DISTANCE
                             'für Distanzdimension und Step muss das i_VM_Feature 2X vorhanden sein
                             If VerifyIf.IsValidIXVIVANMessID(DimCmd.Feat1) = False OrElse VerifyIf.IsValidIXVIVANMessID(DimCmd.Feat2) = False Then
                                 Continue For

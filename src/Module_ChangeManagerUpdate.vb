@@ -130,8 +130,8 @@ Module Module_ChangeManagerUpdate
                     ' The group toggle is read, then set to 2 before the feature is edited. It is
                     ' set back to 1 only on the update path, and only when it was 1 before. After
                     ' a removal or a switch update it stays at 2.
-                    isCheckBoxGroup = LocCmdGroup.GetToggleValue(CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
-                    LocCmdGroup.SetToggleString(2, CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
+                    isCheckBoxGroup = LocCmdGroup.GetToggleValue(PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 1)
+                    LocCmdGroup.SetToggleString(2, PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 1)
                 End If
                 If tmpItem.HasStructureButNoFeatureCmd Then
                     'Update / Verify PP-Commands (Switch-Design)
@@ -167,7 +167,7 @@ Module Module_ChangeManagerUpdate
                         Else
                             'Kommando ist in PP und in SOL
                             tmpItem.Update_Feature(curCmds)
-                            If LocCmdGroup IsNot Nothing AndAlso isCheckBoxGroup = 1 Then LocCmdGroup.SetToggleString(1, CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
+                            If LocCmdGroup IsNot Nothing AndAlso isCheckBoxGroup = 1 Then LocCmdGroup.SetToggleString(1, PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 1)
                         End If
                     End If
                 End If
@@ -400,9 +400,8 @@ Module Module_ChangeManagerUpdate
             CounterProcedure = 1
             Do
                 LocCmd.Next()
-                ' The first type 753 command within 200 steps after the end label is taken as the
-                ' group end.
-                If LocCmd.Type = 753 Then
+                ' The first group end within 200 steps after the end label is taken.
+                If LocCmd.Type = PCDLRN.OBTYPE.pcdTypeGroupEndLang Then
                     End_GroupCmd = LocCmd
                     UidHeaderEndGroup = New UID(End_GroupCmd)
                     Exit Do
@@ -498,8 +497,8 @@ Module Module_ChangeManagerUpdate
                 ' rewritten. It is restored to the saved value further down.
                 If LastGroup_StartCmd IsNot Nothing AndAlso
                     LastGroup_EndCmd IsNot Nothing Then
-                    isCheckBoxGroup = LastGroup_StartCmd.GetToggleValue(CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
-                    LastGroup_StartCmd.SetToggleString(2, CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
+                    isCheckBoxGroup = LastGroup_StartCmd.GetToggleValue(PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 1)
+                    LastGroup_StartCmd.SetToggleString(2, PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 1)
                 End If
 
                 '--------------------------------
@@ -568,7 +567,7 @@ Module Module_ChangeManagerUpdate
                 'Restore State of Group
                 If LastGroup_StartCmd IsNot Nothing AndAlso
                     LastGroup_EndCmd IsNot Nothing Then
-                    LastGroup_StartCmd.SetToggleString(isCheckBoxGroup, CType(136, PCDLRN.ENUM_FIELD_TYPES), 1)
+                    LastGroup_StartCmd.SetToggleString(isCheckBoxGroup, PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 1)
                     curCmds.InsertionPointAfter(LastGroup_EndCmd)
                     LastInsert_BehindCmd = LastGroup_EndCmd
                 End If

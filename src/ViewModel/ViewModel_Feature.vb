@@ -1461,7 +1461,7 @@ Namespace ViewModel
 
             Try
                 Select Case cmd.Type
-                    Case CType(1000, PCDLRN.OBTYPE)
+                    Case PCDLRN.OBTYPE.DIMENSION_START_LOCATION
                         'A new Dimension Locationstart Feature Command
                         IsDimensionInProcess = True
                         Dim Dimensiosstart_Location As PCDLRN.DimensionCmd = cmd.DimensionCommand
@@ -1992,7 +1992,7 @@ Namespace ViewModel
                 Dim currentNode As PCDLRN.Command = Nothing
                 ' With a group command, the scan starts there and runs in group mode.
                 If GroupCmd IsNot Nothing Then
-                    GroupCmd.SetToggleString(2, CType(136, PCDLRN.ENUM_FIELD_TYPES), 0)
+                    GroupCmd.SetToggleString(2, PCDLRN.ENUM_FIELD_TYPES.FLD_TYPE_TF_VISIBLE, 0)
                     currentNode = GroupCmd
                     isDimensionInProcess = True
                 End If
@@ -2018,7 +2018,7 @@ Namespace ViewModel
                         ' Reaching a command of this type removes it and ends the scan. With a
                         ' group command, this and the 100-step cap are the only ways the loop
                         ' ends.
-                        Case CType(753, PCDLRN.OBTYPE)
+                        Case PCDLRN.OBTYPE.pcdTypeGroupEndLang
                             currentNode.Remove()
                             Exit Do
                     End Select
@@ -2686,7 +2686,7 @@ Namespace ViewModel
                         Case CType(604, PCDLRN.OBTYPE)
                             result = m_Image_Auto_Edge
 
-                        Case CType(1106, PCDLRN.OBTYPE), CType(1107, PCDLRN.OBTYPE)
+                        Case PCDLRN.OBTYPE.CMD_DIMENSION_2DDISTANCE, PCDLRN.OBTYPE.CMD_DIMENSION_DISTANCE
                             result = m_Image_DimensionDistance
 
 
