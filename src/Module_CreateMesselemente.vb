@@ -373,7 +373,6 @@ Module Module_CreateMesselemente
 
         '------------------------------------------------------
         Dim retIxvivanMessElement As IxvivanMessElement = Nothing
-        Dim idxOfList As Integer
         Dim HasAttributSNR As Boolean = False
         Dim HasAttributLNR As Boolean = False
         'Search for "$$"
