@@ -17,6 +17,18 @@ Namespace Converter
 		Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
 		End Function
 
+		''' <summary>
+		''' Copies the bitmap into a BitmapSource and deletes the GDI handle made for the copy.
+		''' </summary>
+		Friend Shared Function CreateBitmapSource(ByVal image As System.Drawing.Bitmap) As BitmapSource
+			Dim hBitmap As IntPtr = image.GetHbitmap()
+			Try
+				Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions)
+			Finally
+				DeleteObject(hBitmap)
+			End Try
+		End Function
+
 		Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
 
 			Dim ret As Object = Nothing
@@ -25,15 +37,10 @@ Namespace Converter
 
 				' A value that is Nothing or not a Bitmap throws here. The exception is swallowed
 				' silently and the binding gets Nothing.
-				Dim hBitmap As IntPtr = CType(value, System.Drawing.Bitmap).GetHbitmap
-				Try
-					Dim imgSource As BitmapSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions)
-					If imgSource IsNot Nothing Then
-						ret = imgSource
-					End If
-				Finally
-					DeleteObject(hBitmap)
-				End Try
+				Dim imgSource As BitmapSource = CreateBitmapSource(CType(value, System.Drawing.Bitmap))
+				If imgSource IsNot Nothing Then
+					ret = imgSource
+				End If
 
 			Catch ex As Exception
 			End Try

@@ -3,7 +3,6 @@ Imports System.Windows
 Imports System.Windows.Data
 Imports System.Windows.Interop
 Imports System.Globalization
-Imports System.Runtime.InteropServices
 
 Namespace Converter
 
@@ -25,7 +24,7 @@ Namespace Converter
 						Case ViewModel.ENUM_STATUS_TYPE.STATUS_FEATURE_EXISTS_MORE_THAN_ONCE, ViewModel.ENUM_STATUS_TYPE.STATUS_REFERENCEFEATURE_MISSING, ViewModel.ENUM_STATUS_TYPE.STATUS_MANDATORYROLENANE_MISSING, ViewModel.ENUM_STATUS_TYPE.STATUS_STANDARTPART_MISSING, ViewModel.ENUM_STATUS_TYPE.STATUS_UNSUPPORTED_DIMENSIONAXIS
 							' Int32Rect.Empty copies the whole bitmap. A new BitmapSource is built
 							' on every call.
-							ImageSourceValue = CreateBitmapSource(My.Resources.ErrorImage)
+							ImageSourceValue = Converter_BitmapToBitmapImage.CreateBitmapSource(My.Resources.ErrorImage)
 							Exit Select
 
 						' These four statuses show the warning icon.
@@ -33,13 +32,13 @@ Namespace Converter
 											  ViewModel.ENUM_STATUS_TYPE.STATUS_TYPENOTYETSUPPORTED,
 											  ViewModel.ENUM_STATUS_TYPE.STATUS_MST_MISSINGPARAMETER,
 											  ViewModel.ENUM_STATUS_TYPE.STATUS_MARKEDFORMIRROR_BUTISINCSVLISTALREADY
-							ImageSourceValue = CreateBitmapSource(My.Resources.WarningImage)
+							ImageSourceValue = Converter_BitmapToBitmapImage.CreateBitmapSource(My.Resources.WarningImage)
 							Exit Select
 
 						' Every status not listed above shows the plain message icon, including
 						' any added to ENUM_STATUS_TYPE.
 						Case Else
-							ImageSourceValue = CreateBitmapSource(My.Resources.MessageImage)
+							ImageSourceValue = Converter_BitmapToBitmapImage.CreateBitmapSource(My.Resources.MessageImage)
 							Exit Select
 
 					End Select
@@ -54,19 +53,6 @@ Namespace Converter
 			End Try
 
 			Return BitmapSourceValue
-		End Function
-
-		<DllImport("gdi32.dll")>
-		Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
-		End Function
-
-		Private Shared Function CreateBitmapSource(ByVal image As System.Drawing.Bitmap) As BitmapSource
-			Dim hBitmap As IntPtr = image.GetHbitmap()
-			Try
-				Return Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, System.Windows.Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions)
-			Finally
-				DeleteObject(hBitmap)
-			End Try
 		End Function
 
 		Public Function ConvertBack(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack

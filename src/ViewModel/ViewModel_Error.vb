@@ -46,24 +46,13 @@ Namespace ViewModel
         Public Overridable ReadOnly Property Image As Windows.Media.Imaging.BitmapSource
             Get
 
-                Dim hBmp As IntPtr = My.Resources.ErrorImage.GetHbitmap
-                Dim bmp As Windows.Media.Imaging.BitmapSource
-                Try
-                    bmp =
-            Imaging.CreateBitmapSourceFromHBitmap(hBmp,
-            IntPtr.Zero, Windows.Int32Rect.Empty,
-            Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
-                Finally
-                    DeleteObject(hBmp)
-                End Try
+                Dim bmp As Windows.Media.Imaging.BitmapSource = Converter.Converter_BitmapToBitmapImage.CreateBitmapSource(My.Resources.ErrorImage)
                 ' Freezing makes the bitmap read-only, so it can be used on threads other than the
                 ' one that created it.
                 bmp.Freeze()
                 Return bmp
             End Get
         End Property
-
-        Private Declare Function DeleteObject Lib "gdi32.dll" (hObject As IntPtr) As Boolean
 
         Public ReadOnly Property VM_Feature As ViewModel_Feature
             Get

@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports System.Windows
 Imports System.Windows.Interop
-Imports System.Runtime.InteropServices
 Imports Common.MTObservableCollection
 
 Namespace ViewModel
@@ -42,10 +41,6 @@ Namespace ViewModel
             MyBase.New(ID, Line, Status, Description, Type, File, VM_Feature)
         End Sub
 
-        <DllImport("gdi32.dll")>
-        Private Shared Function DeleteObject(hObject As IntPtr) As <MarshalAs(UnmanagedType.Bool)> Boolean
-        End Function
-
         ''' <summary>
         ''' Built the same way as the error icon; only the resource differs.
         ''' </summary>
@@ -53,17 +48,9 @@ Namespace ViewModel
             Get
 
                 Using oBitmap As System.Drawing.Bitmap = My.Resources.WarningImage
-                    Dim hBitmap As IntPtr = oBitmap.GetHbitmap
-                    Try
-                        Dim bmp As Windows.Media.Imaging.BitmapSource =
-            Imaging.CreateBitmapSourceFromHBitmap(hBitmap,
-            IntPtr.Zero, Windows.Int32Rect.Empty,
-            Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
-                        bmp.Freeze()
-                        Return bmp
-                    Finally
-                        DeleteObject(hBitmap)
-                    End Try
+                    Dim bmp As Windows.Media.Imaging.BitmapSource = Converter.Converter_BitmapToBitmapImage.CreateBitmapSource(oBitmap)
+                    bmp.Freeze()
+                    Return bmp
                 End Using
             End Get
         End Property
