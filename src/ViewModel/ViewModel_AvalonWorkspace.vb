@@ -25,7 +25,6 @@ Namespace ViewModel
             End Get
         End Property
 
-        Private _Workspace As ViewModel_AvalonWorkspace
         Private _AvalonTheme As ENUM_AVALONTHEME
         Private DI As IO.DirectoryInfo
         Private FIAvalonWS As IO.FileInfo
