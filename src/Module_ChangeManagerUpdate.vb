@@ -94,7 +94,6 @@ Module Module_ChangeManagerUpdate
                 MessageBox.Show(exh.Message, "bwAsync_DoWork_ChangeManagerUpdate - Replace_Header()", MessageBoxButton.OK, MessageBoxImage.Warning)
             End Try
 
-            Dim LocStatusBarInfo As New ClsStatusBarInfo
             Dim LocVM_ChangeFeature As New List(Of ViewModel.ViewModel_Feature)
             ' This list is filled on the worker thread but only read in the completion handler.
             ' Removing the features from the bound collection view happens there, after the loop.
@@ -106,9 +105,6 @@ Module Module_ChangeManagerUpdate
                     LocVM_ChangeFeature.Add(tmpItem)
                 End If
             Next
-            ' The progress value is the item index, not a percent. Maximum is the item count, so
-            ' the bar shows for example 3 of 12.
-            LocStatusBarInfo.PGBMaximum = LocVM_ChangeFeature.Count
             Dim LocCounter As Integer = 0
 
             '======================================================
@@ -119,7 +115,10 @@ Module Module_ChangeManagerUpdate
 
             For Each tmpItem As ViewModel.ViewModel_Feature In LocVM_ChangeFeature
                 LocCounter += 1
-                LocStatusBarInfo = New ClsStatusBarInfo With {.PGBMaximum = LocVM_ChangeFeature.Count}
+                ' The progress value is the item index, not a percent. Maximum is the item count,
+                ' so the bar shows for example 3 of 12. Each report gets its own object, so a
+                ' queued report keeps its own feature's message.
+                Dim LocStatusBarInfo As New ClsStatusBarInfo With {.PGBMaximum = LocVM_ChangeFeature.Count}
                 LocStatusBarInfo.Message = i_VM_Workspace.Localize.StatusBarMessages.UpdatingPPWithChangeManager & " " & tmpItem.ID & "..."
                 i_AsyncWorker.ReportProgress(LocCounter, LocStatusBarInfo)
 
