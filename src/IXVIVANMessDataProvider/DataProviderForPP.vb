@@ -27,16 +27,18 @@ Namespace IXVIVANMessDataProvider
     ''' </summary>
   Public Property IXVIVANMessElemente() As IXVIVANMessData.IXVIVANMessElements
       Get
-      ' Each read adds the sample elements to the stored list again. After two reads it holds four
-      ' elements. If GetIXVIVANMessDataForPP returned Nothing, this loop throws.
-      For Each Obj In GetIXVIVANMessDataForPP()
-        Me._IXVIVANMessElemente.Add(Obj)
-      Next
+      ' The sample elements are added only while the stored list is empty, so repeated reads
+      ' return the same elements. If GetIXVIVANMessDataForPP returned Nothing, this loop throws.
+      If Me._IXVIVANMessElemente.Count = 0 Then
+        For Each Obj In GetIXVIVANMessDataForPP()
+          Me._IXVIVANMessElemente.Add(Obj)
+        Next
+      End If
 
       Return Me._IXVIVANMessElemente
     End Get
       Set(ByVal value As IXVIVANMessData.IXVIVANMessElements)
-        ' Replaces the stored list, but the next read still adds the sample elements to it.
+        ' Replaces the stored list; the next read adds the sample elements only if it is empty.
         Me._IXVIVANMessElemente = value
       End Set
     End Property
