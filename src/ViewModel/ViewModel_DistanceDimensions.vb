@@ -172,9 +172,9 @@ Public Class ViewModel_DistanceDimensionClass : Inherits ViewModel_DimensionClas
 
                 aFEAT_CmdText = c.GetText(ENUM_FIELD_TYPES.FEAT_3_TYPE, 3)
                 ' Axis cases take the absolute difference of a single coordinate, chosen by the
-                ' axis text, the parallel or perpendicular flag, and the workplane. For example, Y
-                ' values 2 and 7 give 5. Any combination without a matching case leaves Nominal at
-                ' its previous value.
+                ' axis text, the parallel or perpendicular flag, and the workplane; perpendicular
+                ' takes the coordinate of the named axis. For example, Y values 2 and 7 give 5. Any
+                ' combination without a matching case leaves Nominal at its previous value.
                 If aFEAT_CmdText = "XAXIS" Then
                     If aEnum_DimPerpParallel = ENUM_DIM_PERP_PARALLEL.PARALLEL_DIM Then
                         p1 = New Common.Math.WAI.Point(aPointData1)
@@ -194,7 +194,7 @@ Public Class ViewModel_DistanceDimensionClass : Inherits ViewModel_DimensionClas
                             Case ENUM_WORKPLANE.XPLUS, ENUM_WORKPLANE.XMINUS
                                 Nominal = System.Math.Abs(p1.X - p2.X)
                             Case ENUM_WORKPLANE.YPLUS, ENUM_WORKPLANE.YMINUS
-                                Nominal = System.Math.Abs(p1.Z - p2.Z)
+                                Nominal = System.Math.Abs(p1.X - p2.X)
                             Case ENUM_WORKPLANE.ZPLUS, ENUM_WORKPLANE.ZMINUS
                                 Nominal = System.Math.Abs(p1.X - p2.X)
                         End Select
@@ -216,11 +216,11 @@ Public Class ViewModel_DistanceDimensionClass : Inherits ViewModel_DimensionClas
                         p2 = New Common.Math.WAI.Point(aPointData2.X, aPointData2.Y, aPointData2.Z)
                         Select Case Workplane
                             Case ENUM_WORKPLANE.XPLUS, ENUM_WORKPLANE.XMINUS
-                                Nominal = System.Math.Abs(p1.Z - p2.Z)
+                                Nominal = System.Math.Abs(p1.Y - p2.Y)
                             Case ENUM_WORKPLANE.YPLUS, ENUM_WORKPLANE.YMINUS
-                                Nominal = System.Math.Abs(p1.X - p2.X)
+                                Nominal = System.Math.Abs(p1.Y - p2.Y)
                             Case ENUM_WORKPLANE.ZPLUS, ENUM_WORKPLANE.ZMINUS
-                                Nominal = System.Math.Abs(p1.X - p2.X)
+                                Nominal = System.Math.Abs(p1.Y - p2.Y)
                         End Select
                     End If
                 ElseIf aFEAT_CmdText = "ZAXIS" Then
@@ -240,11 +240,11 @@ Public Class ViewModel_DistanceDimensionClass : Inherits ViewModel_DimensionClas
                         p2 = New Common.Math.WAI.Point(aPointData2.X, aPointData2.Y, aPointData2.Z)
                         Select Case Workplane
                             Case ENUM_WORKPLANE.XPLUS, ENUM_WORKPLANE.XMINUS
-                                Nominal = System.Math.Abs(p1.Y - p2.Y)
+                                Nominal = System.Math.Abs(p1.Z - p2.Z)
                             Case ENUM_WORKPLANE.YPLUS, ENUM_WORKPLANE.YMINUS
-                                Nominal = System.Math.Abs(p1.X - p2.X)
+                                Nominal = System.Math.Abs(p1.Z - p2.Z)
                             Case ENUM_WORKPLANE.ZPLUS, ENUM_WORKPLANE.ZMINUS
-
+                                Nominal = System.Math.Abs(p1.Z - p2.Z)
                         End Select
                     End If
                 ElseIf aFEAT_CmdText = Feat2.ID Then
