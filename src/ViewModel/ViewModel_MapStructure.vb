@@ -221,7 +221,8 @@ Namespace ViewModel
 
         ''' <summary>
         ''' true, if all mappings are completed
-        ''' if one of the properties below is set to true, value for this property is checked
+        ''' if one of the properties below is set to true, value for this property is checked;
+        ''' if one is set to false, it is false
         ''' </summary>
         ''' <remarks></remarks>
         Protected _IsMappingCompleted As Boolean
@@ -247,10 +248,12 @@ Namespace ViewModel
             Set(ByVal value As Boolean)
                 ' The field is stored before the recheck because CheckIf_IsMappingCompleted reads
                 ' the three flags through their getters. Only True triggers the recheck. Setting
-                ' False leaves IsMappingCompleted at its previous value.
+                ' False also sets IsMappingCompleted to False.
                 _IsSNRMappingCompleted = value
                 If value = True Then
                     IsMappingCompleted = CheckIf_IsMappingCompleted()
+                Else
+                    IsMappingCompleted = False
                 End If
                 OnPropertyChanged(New PropertyChangedEventArgs("IsSNRMappingCompleted"))
             End Set
@@ -266,10 +269,13 @@ Namespace ViewModel
                 Return _IsRegionMappingCompleted
             End Get
             Set(ByVal value As Boolean)
-                ' Same order and rule as IsSNRMappingCompleted: store first, recheck only on True.
+                ' Same order and rule as IsSNRMappingCompleted: store first, recheck on True,
+                ' False clears IsMappingCompleted.
                 _IsRegionMappingCompleted = value
                 If value = True Then
                     IsMappingCompleted = CheckIf_IsMappingCompleted()
+                Else
+                    IsMappingCompleted = False
                 End If
                 OnPropertyChanged(New PropertyChangedEventArgs("IsRegionMappingCompleted"))
             End Set
@@ -285,10 +291,13 @@ Namespace ViewModel
                 Return _IsBereichMappingCompleted
             End Get
             Set(ByVal value As Boolean)
-                ' Same order and rule as IsSNRMappingCompleted: store first, recheck only on True.
+                ' Same order and rule as IsSNRMappingCompleted: store first, recheck on True,
+                ' False clears IsMappingCompleted.
                 _IsBereichMappingCompleted = value
                 If value = True Then
                     IsMappingCompleted = CheckIf_IsMappingCompleted()
+                Else
+                    IsMappingCompleted = False
                 End If
                 OnPropertyChanged(New PropertyChangedEventArgs("IsBereichMappingCompleted"))
             End Set
