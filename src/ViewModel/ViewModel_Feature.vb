@@ -217,9 +217,6 @@ Namespace ViewModel
                 _VM_Status = New ViewModel_ChangeStatus(Me, _ViewModelM_Workspace)
 
                 PPFeature = New FeatureData
-                ' This clears the workspace's IXVIVANMessElements for every feature built this
-                ' way. Afterwards the list holds only the elements parsed from this command.
-                _ViewModelM_Workspace.IXVIVANMessElements.Clear()
 
                 Dim SOLDefinition As New List(Of String)
                 SOLDefinition = Get_SOLDefinitionFromCommand(cmd)
