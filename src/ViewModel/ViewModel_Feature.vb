@@ -1664,16 +1664,16 @@ Namespace ViewModel
                                 If CurrentMove IsNot Nothing AndAlso CurrentMove.IsMove Then
                                     Dim MoveCmd = CurrentMove.MoveCommand
                                     If MoveCmd IsNot Nothing Then
-                                        ' DeltaFeatureVector takes this move's XYZ, and the sum is
-                                        ' written back to the move. Example: delta (1, 0, 0) and a
-                                        ' first move at (100, 0, 50) write (101, 0, 50). The sum
-                                        ' is carried on to the next move in the loop.
-                                        DeltaFeatureVector.X += MoveCmd.XYZ.X
-                                        DeltaFeatureVector.Y += MoveCmd.XYZ.Y
-                                        DeltaFeatureVector.Z += MoveCmd.XYZ.Z
-                                        CurrentMove.PutText(DeltaFeatureVector.X.ToString, CType(7, PCDLRN.ENUM_FIELD_TYPES), 1)
-                                        CurrentMove.PutText(DeltaFeatureVector.Y.ToString, CType(8, PCDLRN.ENUM_FIELD_TYPES), 1)
-                                        CurrentMove.PutText(DeltaFeatureVector.Z.ToString, CType(9, PCDLRN.ENUM_FIELD_TYPES), 1)
+                                        ' The move's XYZ plus DeltaFeatureVector is written back
+                                        ' to the move. Example: delta (1, 0, 0) and a move at
+                                        ' (100, 0, 50) write (101, 0, 50). Each move is shifted by
+                                        ' the same delta.
+                                        Dim MoveX As Double = DeltaFeatureVector.X + MoveCmd.XYZ.X
+                                        Dim MoveY As Double = DeltaFeatureVector.Y + MoveCmd.XYZ.Y
+                                        Dim MoveZ As Double = DeltaFeatureVector.Z + MoveCmd.XYZ.Z
+                                        CurrentMove.PutText(MoveX.ToString, CType(7, PCDLRN.ENUM_FIELD_TYPES), 1)
+                                        CurrentMove.PutText(MoveY.ToString, CType(8, PCDLRN.ENUM_FIELD_TYPES), 1)
+                                        CurrentMove.PutText(MoveZ.ToString, CType(9, PCDLRN.ENUM_FIELD_TYPES), 1)
                                     End If
                                 End If
 
