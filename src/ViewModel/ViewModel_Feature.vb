@@ -1852,7 +1852,7 @@ Namespace ViewModel
                         distdim.IsChangeOn_Dimension_Reason = String.Empty
 
                         Dim index As Integer
-                        index = distdim.VM_Feature2.VM_FeatureInPP.VM_DistanceDimensions.IndexOf(distdim)
+                        index = distdim.VM_Feature1.VM_FeatureInPP.VM_DistanceDimensions.IndexOf(distdim)
                         Dim temp As ViewModel_DistanceDimensionClass = distdim.VM_Feature1.VM_FeatureInPP.VM_DistanceDimensions(index)
                         Module_ChangeManagerCompare.Compare_Feature(distdim.VM_Feature1)
 
