@@ -1903,7 +1903,7 @@ Namespace ViewModel
                                 If VM_Status.IsChangeOn_Y OrElse VM_Status.IsChangeOn_YAxis_OTol OrElse VM_Status.IsChangeOn_YAxis_UTol Then
                                     If LocationDimension.DIMENSION_Y_LOCATION Is Nothing Then
 
-                                        cmds.InsertionPointAfter(PCDCmd)
+                                        cmds.InsertionPointAfter(Cmd)
                                         DimensionCmd = cmds.Add(CType(1003, PCDLRN.OBTYPE), True).DimensionCommand
                                     Else
                                         DimensionCmd = LocationDimension.DIMENSION_Y_LOCATION
@@ -1920,7 +1920,7 @@ Namespace ViewModel
                                     Dim IsDimensionWrittenWithFeature As Boolean = LocationDimension.IsWrittenWithFeature
                                     If LocationDimension.DIMENSION_Z_LOCATION Is Nothing Then
 
-                                        cmds.InsertionPointAfter(PCDCmd)
+                                        cmds.InsertionPointAfter(Cmd)
 
                                         DimensionCmd = cmds.Add(CType(1004, PCDLRN.OBTYPE), True).DimensionCommand
                                     Else
