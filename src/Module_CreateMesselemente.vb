@@ -551,7 +551,7 @@ Module Module_CreateMesselemente
                 ' Modals über mehre SNR bis zum nächsten Messelement gültig 
                 ' außer "BS"
                 curIxvivanSNR = New SNR
-                If Mid(strLine, 1, 12) = "#SNR:        " Then
+                If Mid(strLine, 1, 12) = "#SNR:       " Then
                     HasAttributEinzelteilKennung = False
                     curIxvivanSNR = New SNR
                     curIxvivanSNR.dBlechstaerke = curIxvivanModals.dBS
