@@ -70,12 +70,12 @@ Public Class IXVIVANMessShared
                     Case 4
                         ixvivanSNR.BennenungTeil = OneSNR
                     Case 5
-                        ' The string and the flag are set before CDbl runs. A non-numeric or
+                        ' The string and the flag are set before the parse. A non-numeric or
                         ' empty fifth field therefore leaves them changed, while the catch
                         ' skips the write-back to the modals below.
                         ixvivanSNR.Blechstaerke = "#BS:" & OneSNR
                         bAttributBlechstärke = True
-                        ixvivanSNR.dBlechstaerke = CDbl(OneSNR)
+                        ixvivanSNR.dBlechstaerke = Double.Parse(OneSNR, System.Globalization.CultureInfo.InvariantCulture)
                     Case 6
                         ixvivanSNR.Dokumententeil = OneSNR
                     Case 7
@@ -149,7 +149,7 @@ Public Class IXVIVANMessShared
                     Case 5
                         ixvivanSNR.Blechstaerke = "#BS:" & OneSNR
                         bAttributBlechstärke = True
-                        ixvivanSNR.dBlechstaerke = CDbl(OneSNR)
+                        ixvivanSNR.dBlechstaerke = Double.Parse(OneSNR, System.Globalization.CultureInfo.InvariantCulture)
                     Case 6
                         ixvivanSNR.Dokumententeil = OneSNR
                     Case 7

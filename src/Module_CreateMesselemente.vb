@@ -566,13 +566,13 @@ Module Module_CreateMesselemente
                 curIxvivanModals.sBS = strLine.Substring(0, 8)
                 ' Substring(0, 8) above throws on a line shorter than eight characters, and the
                 ' catch skips the line. A blank value after "#BS:" sets the thickness to 0;
-                ' otherwise CDbl parses it with the current culture's decimal separator.
+                ' otherwise it is parsed with the file's decimal point, whatever the culture.
                 If Trim(strLine.Substring(4)) = "" Then
                     HasAttributBlechstärke = False
                     curIxvivanModals.dBS = 0
                 Else
                     HasAttributBlechstärke = True
-                    curIxvivanModals.dBS = CDbl(Trim(strLine.Substring(4)))
+                    curIxvivanModals.dBS = Double.Parse(Trim(strLine.Substring(4)), System.Globalization.CultureInfo.InvariantCulture)
                 End If
 
                 ' The thickness is copied into the current SNR and into the modals, where a later
