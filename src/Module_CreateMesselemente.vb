@@ -583,10 +583,9 @@ Module Module_CreateMesselemente
 
             ElseIf (Mid(strLine, 1, 2) = "#K") Then
 
-                ' End stops the whole application right after this box. No Finally block or
-                ' completion handler runs, and the SOL file keeps its rewritten form.
+                ' The line is shown and skipped; no element is returned for it.
                 MsgBox(strLine, MsgBoxStyle.Exclamation, "NOT YET supported '#K'")
-                End
+                Return Nothing
             ElseIf (Mid(strLine, 1, 2) = "#S") Then  ' Found Modal for Typ 3
             ElseIf (Mid(strLine, 1, 1) = "#") Then 'Found Modal for Typ H oder qsdefb-Messtaster
             End If
